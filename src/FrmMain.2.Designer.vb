@@ -1,0 +1,52 @@
+Partial Class FrmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Bt4 As Button
+    Friend WithEvents Bt3 As Button
+    Friend WithEvents Bt2 As Button
+    Friend WithEvents TxtSerial As TextBox
+    Friend WithEvents StatusStrip2 As StatusStrip
+    Friend WithEvents LblStatusSerialPlaca As ToolStripStatusLabel
+    Friend WithEvents TxtSerialBarcode As TextBox
+    Friend WithEvents LblStatusSerialBalanca As ToolStripStatusLabel
+    Friend WithEvents LblStatusSerialBarcode As ToolStripStatusLabel
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Button2 As Button
+    Friend WithEvents NumericUpDown1 As NumericUpDown
+    Friend WithEvents TxtDisplay2 As TextBox
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents BtPrinter As Button
+    Friend WithEvents BtLogin As Button
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents C1F3 As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents Label2 As Label
+    Friend WithEvents Label1 As Label
+    Friend WithEvents C1F4 As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents LblErrorBalanca As Label
+    Friend WithEvents LblUltimoPeso As Label
+    Friend WithEvents C1F8 As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents TxtSerialBag As TextBox
+    Friend WithEvents LblStatusSerialBag As ToolStripStatusLabel
+    Friend WithEvents TextBox3 As TextBox
+    Friend WithEvents Num1 As NumericUpDown
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents BtProduzir As Button
+    Friend WithEvents BackProducao As System.ComponentModel.BackgroundWorker
+    Friend WithEvents TimerBalanca50KG As Timer
+    Friend WithEvents TxtSerialBalanca50KG As TextBox
+    Friend WithEvents Num2 As NumericUpDown
+    Friend WithEvents C1Peso2 As C1.Win.C1Input.C1NumericEdit
+    Friend WithEvents BackBalanca50KG As System.ComponentModel.BackgroundWorker
+    Friend WithEvents BtOpenPort As Button
+    Friend WithEvents TimerBalancaBag As Timer
+    Friend WithEvents BtProducaoManual As Button
+    Friend WithEvents Button3 As Button
+    Friend WithEvents ServiceController1 As ServiceProcess.ServiceController
+    Friend WithEvents TimerAtualizaTela As Timer
+    Friend WithEvents BotaoProducao As Button
+    Friend WithEvents TimerBigBag As Timer
+    Friend WithEvents TimerPlaca As Timer
+    Friend WithEvents BackPlaca As System.ComponentModel.BackgroundWorker
+    Friend WithEvents BtProduzirBigBag As Button
+    Friend WithEvents MenuStrip1 As MenuStrip
+End Class

@@ -1,0 +1,330 @@
+Imports System.IO.Ports
+Imports System.Timers
+Imports System.ServiceProcess
+Imports System.Drawing.Text
+Imports System.Drawing
+Imports ADODB
+Imports LeituraBalanca
+
+
+Imports System
+Imports System.Data.OleDb
+Imports System.Net.NetworkInformation
+Imports System.Net.Sockets
+
+Partial Public Class FrmMain
+    Inherits System.Windows.Forms.Form
+
+#Region "SOCKET ETICHETTE BIG PASS"
+
+    Private Sub ShowText()
+
+        ' The TextBox may only be touched on the thread that created it. Calls from other threads
+        ' are passed through Invoke, which waits until ShowText has run, so readData is shown
+        ' before the loop replaces it.
+        If Me.InvokeRequired Then
+            Dim msg As New MethodInvoker(AddressOf ShowText)
+            Me.Invoke(msg)
+            Return
+        End If
+
+        Me.TxtDisplay.Text += readData
+        Me.TxtDisplay.SelectionStart = Me.TxtDisplay.TextLength
+        Me.TxtDisplay.ScrollToCaret()
+
+    End Sub
+
+    Private Sub RunClient()
+        While clientSocket.Connected
+            Try
+                serverStream = clientSocket.GetStream()
+
+                ' A new zero-filled buffer is made each pass. Bytes that Read does not fill stay
+                ' zero, and GetDispData skips zero bytes.
+                Dim inStream(clientSocket.ReceiveBufferSize) As Byte
+
+                serverStream.Read(inStream, 0, clientSocket.ReceiveBufferSize)
+
+                GetDispData(inStream)
+
+                readData = DispData
+                DispData = ""
+
+                ShowText()
+            Catch ex As Exception
+                ' Any read or decode error ends the loop for good; nothing here reconnects.
+                Exit While
+            End Try
+
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' Returns the number of display bytes and leaves their text in DispData. fstate starts at 0 on
+    ''' every call, so an IAC sequence split across two reads is not joined.
+    ''' </summary>
+    Function GetDispData(ByRef RecvData() As Byte) As Long
+
+        Dim DispLen As Long
+        Dim i As Long
+        Dim done As Long
+        Dim RecvByte As Byte
+        Dim RespBuf As String = ""
+        Dim Resps As String = ""
+        Dim fstate As Integer
+        Dim tmp As String
+        Dim opt As Byte
+        Dim bytVal As Byte
+        Dim strTemp As String
+        Dim RespArr As Object
+
+        DispLen = UBound(RecvData)
+        ReDim DispBuf(DispLen)
+
+        done = 0
+        fstate = 0
+
+        For i = 0 To DispLen
+            RecvByte = RecvData(i)
+
+            ' if we get a null byte for some reason, dont try to decode it.
+            If RecvByte = 0 Then
+                Continue For
+            End If
+
+            ' States: 0 text, 1 after IAC, 2 DONT, 3 DO, 4 WONT, 5 WILL, 6 after SB, 7 inside a
+            ' subnegotiation until SE.
+            Select Case fstate
+                Case 0
+                    If RecvByte = CMD_IAC Then
+                        fstate = 1
+                    Else
+                        DispBuf(done) = RecvData(i)
+                        done += 1
+                    End If
+                Case 1
+
+                    ' IAC has been received
+                    Select Case RecvByte
+                        'negotiation commands
+                        Case CMD_DONT
+                            fstate = 2
+                        Case CMD_DO
+                            fstate = 3
+                        Case CMD_WONT
+                            fstate = 4
+                        Case CMD_WILL
+                            fstate = 5
+                        Case CMD_SB
+                            fstate = 6
+                        Case Else
+                            'not handling others.
+                            fstate = 0
+                    End Select
+                Case 3 ' Do
+                    Select Case RecvData(i)
+                        Case 0   ' don't we don't support this
+                            RespBuf = CMD_IAC & "," & CMD_WILL & "," & RecvData(i)
+                        Case 3
+                            RespBuf = CMD_IAC & "," & CMD_WILL & "," & RecvData(i)
+                        Case OPT_TERM   ' terminal type
+                            RespBuf = CMD_IAC & "," & CMD_WILL & "," & RecvData(i)
+                        Case OPT_NAWS   ' window size
+                            ' The window size goes out right after WILL, in the same reply,
+                            ' without waiting for the device to ask for it.
+                            RespBuf = CMD_IAC & "," & CMD_WILL & "," & RecvData(i) & "," & CMD_IAC & "," & CMD_SB & "," & OPT_NAWS & ",0,132,0,0," & CMD_IAC & "," & CMD_SE
+                        Case Else   ' won't send ALL other requests
+                            RespBuf = CMD_IAC & "," & CMD_WONT & "," & RecvData(i)
+                    End Select
+                    fstate = 0
+                Case 5                                          ' will
+                    Select Case RecvData(i)
+                        Case 0   ' don't we don't support this
+                            RespBuf = CMD_IAC & "," & CMD_DO & "," & RecvData(i)
+                        Case 1                                  ' ECHO
+                            RespBuf = CMD_IAC & "," & CMD_DO & "," & RecvData(i)
+                        Case 3
+                            RespBuf = CMD_IAC & "," & CMD_DO & "," & RecvData(i)
+                        Case Else                               ' won't DONT
+                            RespBuf = CMD_IAC & "," & CMD_DONT & "," & RecvData(i)
+                    End Select
+                    fstate = 0
+                Case 4                                          ' wont
+                    ' Any other option after WONT or DONT gets no reply.
+                    Select Case RecvData(i)
+                        Case 1                                  'dont echo
+                            RespBuf = CMD_IAC & "," & CMD_DONT & "," & RecvData(i)
+                        Case 3                                  'unlikely but maybe this is oppossite of will.
+                            RespBuf = CMD_IAC & "," & CMD_DONT & "," & RecvData(i)
+                    End Select
+                    fstate = 0
+                Case 2   ' responding to a "dont"
+                    Select Case RecvData(i)
+                        Case 1   ' echo? Then don't do it
+                            RespBuf = CMD_IAC & "," & CMD_WONT & "," & RecvData(i)
+
+                        Case OPT_NAWS     ' NAWS Window Size
+                            RespBuf = CMD_IAC & "," & CMD_WONT & "," & RecvData(i)
+                    End Select
+                    fstate = 0
+                ' Only terminal type and environment subnegotiations are followed to SE. For any
+                ' other option, the following bytes are read as plain text.
+                Case 6
+                    Select Case RecvData(i)
+                        Case OPT_TERM
+                            opt = OPT_TERM   ' terminal type
+                            fstate = 7
+                        Case OPT_NENVIR  ' Telnet Environ Option
+                            opt = OPT_NENVIR
+                            fstate = 7
+                        Case Else
+                            fstate = 0
+                    End Select
+                Case 7
+                    ' Bytes before SE are skipped. Only terminal type gets an answer; environment
+                    ' is read through and dropped.
+                    If RecvData(i) = CMD_SE Then
+                        If opt = OPT_TERM Then
+                            RespBuf = CMD_IAC & "," & CMD_SB & "," & OPT_TERM & "," & 0 & ",86,84,49,48,48," & CMD_IAC & "," & CMD_SE
+                        End If
+                        fstate = 0
+                    End If
+            End Select
+
+            ' Replies are gathered as comma-separated decimal codes for the whole buffer and sent
+            ' once, after the loop.
+            If RespBuf <> "" Then
+                If Resps = "" Then
+                    tmp = ""
+                Else
+                    tmp = ","
+                End If
+
+                Resps = Resps & tmp & RespBuf
+                RespBuf = ""
+            End If
+        Next i
+        If done > 0 Then
+            ' Trims the unused tail so that the loop below adds only received text.
+            ReDim Preserve DispBuf(done - 1)
+
+            For Each bytVal In DispBuf
+                ' Chr maps each byte through the system ANSI code page.
+                DispData &= Chr(bytVal)
+            Next
+
+            ' These steps turn every line end into CrLf for the TextBox. For example "a" CrLf "b"
+            ' Cr "c" Lf becomes "a" CrLf "bc" CrLf; a lone Cr is dropped.
+            strTemp = Replace(DispData, vbCrLf, vbLf) 'Only LF is left
+            strTemp = Replace(strTemp, vbCr, "") 'Remove all Cr
+            strTemp = Replace(strTemp, vbLf, vbCrLf) 'Replace LF with CrLf
+            DispData = strTemp
+        Else
+            DispData = ""
+        End If
+
+        GetDispData = done
+
+        Dim buffer() As Byte     ' This buffer contains the response that should be returned
+        If Resps <> "" Then
+            RespArr = Split(Resps, ",")
+            ReDim buffer(UBound(RespArr))
+            For i = 0 To UBound(RespArr)
+                ' Each token is a decimal code from 0 to 255, so Val fits it into a Byte.
+                buffer(i) = Val(RespArr(i))
+            Next
+            serverStream.Write(buffer, 0, buffer.Length)
+        End If
+
+    End Function
+
+#End Region
+
+
+#Region "CARREGAMENTO DROP LINHADIGITACAO"
+
+    ' Procedura che inserisce nella combo tutte le descrizioni
+    Private Sub CarregaOrdemProd()
+
+        Dim GestDB As ADODB.Connection = ModuloSupervisorio.ConectarDB
+        Dim Comando As String
+        Dim DataOp As Date
+
+        Dim ListaRagSoc As New ArrayList
+        ' Value 0 is the placeholder entry and stays first in the list.
+        ListaRagSoc.Add(New CaricaCombo(0, "SELECIONAR O.P"))
+
+        Dim Tabella As New Recordset
+
+        ' -----------------------------------------------------------------------
+        ' SE DEVE VEDERE TODAS AS OPs
+        ' -----------------------------------------------------------------------
+        If xVerTodasOPs = True Then
+
+            ' A vIdLinhaProd of 0 means every line. Both branches keep status 1 to 2 and the same
+            ' order.
+            If vIdLinhaProd = 0 Then
+                Comando = "select IdOrdemProd,Lote,DataOP,NumeroOP,Codigo,OrdemProd.Descricao as DescOP " &
+                              "from OrdemProd " &
+                              "left join Produtos on OrdemProd.IdProduto = Produtos.IdProduto " &
+                              "where idStatusOp >= 1 and idStatusOP <=2 order by DataOP,Codigo,Lote"
+            Else
+                Comando = "select IdOrdemProd,Lote,DataOP,NumeroOP,Codigo,OrdemProd.Descricao as DescOP " &
+                              "from OrdemProd " &
+                              "left join Produtos on OrdemProd.IdProduto = Produtos.IdProduto " &
+                              "where IdLinhaProd = " & Str$(vIdLinhaProd) & " and idStatusOp >= 1 and idStatusOP <=2 order by DataOP,Codigo,Lote"
+            End If
+
+            ' -----------------------------------------------------------------------
+            ' SE DEVE VEDER SOMENTE AS OPs ATIVAS
+            ' -----------------------------------------------------------------------
+        Else
+
+            If vIdLinhaProd = 0 Then
+                Comando = "select IdOrdemProd,Lote,DataOP,NumeroOP,Codigo,OrdemProd.Descricao as DescOP " &
+                              "from OrdemProd " &
+                              "left join Produtos on OrdemProd.IdProduto = Produtos.IdProduto " &
+                              "where idStatusOp >= 1 and idStatusOP <=2 and DataOP <= '" & Format(Now, "yyyy-MM-dd") & " 23:59:59'  order by DataOP,Codigo,Lote"
+            Else
+                Comando = "select IdOrdemProd,Lote,DataOP,NumeroOP,Codigo,OrdemProd.Descricao as DescOP " &
+                              "from OrdemProd " &
+                              "left join Produtos on OrdemProd.IdProduto = Produtos.IdProduto " &
+                              "where IdLinhaProd = " & Str$(vIdLinhaProd) & " and idStatusOp >= 1 and idStatusOP <=2 and DataOP <= '" & Format(Now, "yyyy-MM-dd") & " 23:59:59' order by DataOP,Codigo,Lote"
+            End If
+
+        End If
+
+
+        Tabella.Open(Comando, GestDB, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockUnspecified)
+
+        If Tabella.RecordCount > 0 Then
+            While Tabella.EOF = False
+
+                ' A null date becomes Date's minimum value, which is shown as "01/01/01" in the
+                ' label.
+                DataOp = IIf(IsDBNull(Tabella.Fields("DataOp").Value), Nothing, Tabella.Fields("DataOp").Value)
+                ListaRagSoc.Add(New CaricaCombo(IIf(IsDBNull(Tabella.Fields("idOrdemProd").Value), 0, Tabella.Fields("idOrdemProd").Value), "O.P: " & IIf(IsDBNull(Tabella.Fields("NumeroOP").Value), "", Tabella.Fields("NumeroOP").Value) & " | " & Format(DataOp, "dd/MM/yy") & " |L: " & IIf(IsDBNull(Tabella.Fields("Lote").Value), "", Tabella.Fields("Lote").Value) & " |P: " & Trim(IIf(IsDBNull(Tabella.Fields("Codigo").Value), "", Tabella.Fields("Codigo").Value)) & " |: " & IIf(IsDBNull(Tabella.Fields("DescOP").Value), "", Tabella.Fields("DescOP").Value)))
+
+                Tabella.MoveNext()
+            End While
+        End If
+
+        Tabella.Close()
+        Tabella = Nothing
+
+        ' The connection is opened again by ConectarDB on each load and closed here.
+        GestDB.Close()
+        GestDB = Nothing
+
+        ' The binding looks up these names as properties of CaricaCombo. DataSource is set last,
+        ' so it binds once with both members already in place.
+        Me.CbOrdemProd.DisplayMember = "Descrizione"
+        Me.CbOrdemProd.ValueMember = "Valor"
+        Me.CbOrdemProd.DataSource = ListaRagSoc
+
+    End Sub
+
+#End Region
+
+
+End Class
