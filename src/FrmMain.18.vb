@@ -309,7 +309,7 @@ Partial Public Class FrmMain
         xQuery = "update Producao set PalletFechado = 1 where conferido = 1 and idPallet = " & Str(eptPallet) & " and idOrdemProd = " & Str(eptIdOP)
         cn.Execute(xQuery)
 
-        xQuery = "update Pallet set Fechado = 1,DataHoraPrint = '" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',QtCaixas = " & Str(eptQt) & " where idPallet = " & Str(xIdPalletSel)
+        xQuery = "update Pallet set Fechado = 1,DataHoraPrint = '" & Strings.Format(Now, "yyyy-MM-dd HH:mm:ss") & "',QtCaixas = " & Str(eptQt) & " where idPallet = " & Str(xIdPalletSel)
         cn.Execute(xQuery)
 
         ' The ZPL is built once, so the stored script and the printed label are the same text.

@@ -442,7 +442,7 @@ Partial Public Class FrmMain
     Friend WithEvents Ck01 As CheckBox
     Friend WithEvents Ck03 As CheckBox
     Friend WithEvents dgFIFOPeso As DataGridView
-    Friend WithEvents timerS71200 As Timer
+    Friend WithEvents timerS71200 As System.Windows.Forms.Timer
     Friend WithEvents gbC1F8 As GroupBox
     Friend WithEvents gbFIFOPeso As GroupBox
     Friend WithEvents pesoformatado As DataGridViewTextBoxColumn
@@ -451,7 +451,7 @@ Partial Public Class FrmMain
     Friend WithEvents DataSetLic As DataSetLic
     Friend WithEvents lblLeituras As Label
     Friend WithEvents dgDataBlockS7 As DataGridView
-    Friend WithEvents timerDgS7 As Timer
+    Friend WithEvents timerDgS7 As System.Windows.Forms.Timer
     Friend WithEvents entrada As DataGridViewTextBoxColumn
     Friend WithEvents funcao As DataGridViewTextBoxColumn
     Friend WithEvents valor As DataGridViewTextBoxColumn

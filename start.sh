@@ -1,0 +1,11 @@
+#!/usr/bin/env bash
+# Starts ZenveVan: installs what is missing, brings MariaDB up, builds and runs the program with Mono.
+set -e
+cd "$(dirname "$0")"
+bash scripts/install.sh
+bash scripts/db.sh
+dotnet build src/ZenveVan.vbproj -v q -nologo
+cd src/bin/Debug/net48
+run=(env MONO_IOMAP=all mono ZenveVan.exe "$@")
+if [ -z "$DISPLAY" ]; then run=(xvfb-run -a "${run[@]}"); fi
+exec "${run[@]}"
