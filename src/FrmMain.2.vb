@@ -113,6 +113,7 @@ Partial Public Class FrmMain
 
     Public Sub New()
         InitializeComponent()
+        AddHandler serialPort3.DataReceived, AddressOf DataReceivedPlaca
     End Sub
 
     Public Sub updateTextBox()
@@ -135,6 +136,19 @@ Partial Public Class FrmMain
             ' so "12.50" + CR gives "12.50".
             readBuffer = serialPort50KG.ReadTo(vbCr)
             xStringa50KG = readBuffer
+        Catch ex As Exception
+        End Try
+    End Sub
+    ''' <summary>
+    ''' serialPort3 is global and FrmIngresso opens it, so each station joins it in New. The read runs
+    ''' on the UI thread, so a closed station's failing Invoke leaves the data for the open ones.
+    ''' </summary>
+    Private Sub DataReceivedPlaca(sender As Object, e As SerialDataReceivedEventArgs)
+        Try
+            Me.Invoke(New myDelegate(Sub()
+                                         xStringaPlaca = serialPort3.ReadExisting
+                                         updateTextBox()
+                                     End Sub))
         Catch ex As Exception
         End Try
     End Sub

@@ -1,0 +1,3 @@
+Public Class DataSetLic
+    Inherits System.Data.DataSet
+End Class
