@@ -1,0 +1,42 @@
+Imports ZenveVan
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Points the program's connection settings at a fresh database built from db/schema.sql on the
+''' local MariaDB (ZV_TEST_DB names it; zenvevan_test by default) and opens it with ConectarDB.
+''' </summary>
+Public Module BancoDeTeste
+    Private pronto As Boolean
+
+    Public Function Banco() As ADODB.Connection
+        If Not pronto Then
+            vDataBaseTipo = "MySQL" : xIpServidor = "127.0.0.1" : xPortaMySQL = "3306"
+            xUserServidor = "root" : xPasswordMySQL = "<DB_PASSWORD>" : xDriverMySQL = "{mysql odbc 5.1 driver}"
+            xBancoDeDados = If(Environment.GetEnvironmentVariable("ZV_TEST_DB"), "zenvevan_test")
+            Dim c As New ADODB.Connection
+            c.ConnectionString = "server=127.0.0.1;port=3306;uid=root;password=<DB_PASSWORD>;"
+            c.Open()
+            c.Execute("drop database if exists " & xBancoDeDados)
+            c.Execute("create database " & xBancoDeDados)
+            c.DefaultDatabase = xBancoDeDados
+            Dim schema = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "db", "schema.sql")
+            Dim linhas = IO.File.ReadAllLines(schema).Where(Function(l) Not l.TrimStart.StartsWith("--"))
+            For Each s In String.Join(vbLf, linhas).Split(";"c)
+                If s.Trim <> "" Then c.Execute(s)
+            Next
+            c.Close()
+            pronto = True
+        End If
+        Return ConectarDB()
+    End Function
+
+    ''' <summary>Runs each statement on a fresh connection (test data).</summary>
+    Public Sub Sql(ParamArray comandos() As String)
+        Dim c = Banco()
+        For Each s In comandos
+            c.Execute(s)
+        Next
+        c.Close()
+    End Sub
+End Module
