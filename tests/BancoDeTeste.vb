@@ -39,4 +39,10 @@ Public Module BancoDeTeste
         Next
         c.Close()
     End Sub
+
+    ''' <summary>Calls a member of the program's own code that is not public (a form's handler, say).</summary>
+    Public Function Chama(alvo As Object, nome As String, ParamArray args() As Object) As Object
+        Dim f = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        Return alvo.GetType.GetMethod(nome, f).Invoke(alvo, args)
+    End Function
 End Module
