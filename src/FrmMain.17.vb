@@ -53,6 +53,13 @@ Partial Public Class FrmMain
         Next
 
     End Sub
+    ''' <summary>
+    ''' GetBalancaBag reads every frame in TxtSerialBag, so TextBox3 is rebuilt, one line per frame.
+    ''' </summary>
+    Private Sub TxtSerialBag_TextChanged(sender As Object, e As EventArgs) Handles TxtSerialBag.TextChanged
+        TextBox3.Clear()
+        GetBalancaBag()
+    End Sub
 
     Private Sub Panel1_Paint(sender As Object, e As PaintEventArgs) Handles Panel1.Paint
 

@@ -261,6 +261,48 @@ Partial Public Class FrmMain
         End If
     End Sub
     ''' <summary>
+    ''' The printer image in column 0 of a data row reprints that unit's (C1F3) or pallet's (C1F4)
+    ''' label; BtPrinter reprints the last unit label.
+    ''' </summary>
+    Private Sub C1F3_Click(sender As Object, e As EventArgs) Handles C1F3.Click
+        If C1F3.MouseCol = 0 And C1F3.MouseRow > 0 Then ReimprimeEtiqueta(C1F3(C1F3.RowSel, "RG"), False)
+    End Sub
+    Private Sub C1F4_Click(sender As Object, e As EventArgs) Handles C1F4.Click
+        If C1F4.MouseCol = 0 And C1F4.MouseRow > 0 Then ReimprimeEtiqueta(C1F4(C1F4.RowSel, "Id"), True)
+    End Sub
+    Private Sub BtPrinter_Click(sender As Object, e As EventArgs) Handles BtPrinter.Click
+        ReimprimeEtiqueta(xUltimoRGImpresso, False)
+    End Sub
+    ''' <summary>
+    ''' Sends the stored ZPL of a label (Producao.Etiqueta) or pallet (idPallet) to the printer
+    ''' that printed it first; nothing is sent when none is stored.
+    ''' </summary>
+    Private Sub ReimprimeEtiqueta(ByVal eptChave As Object, ByVal eptPallet As Boolean)
+        Dim cmd As New ADODB.Command
+        Dim rs As ADODB.Recordset
+        Dim xZPL As String = ""
+        cmd.ActiveConnection = ConectarDB()
+        cmd.CommandText = IIf(eptPallet, "select scriptZPL from Pallet where idPallet = ?",
+            "select z.CodZPL from producaotempzpl z inner join Producao p on p.idProducao = z.idproducao where p.Etiqueta = ?")
+        rs = cmd.Execute(, New Object() {eptChave})
+        If Not rs.EOF Then xZPL = IIf(IsDBNull(rs.Fields(0).Value), "", rs.Fields(0).Value)
+        cmd.ActiveConnection.Close()
+        If xZPL = "" Then Exit Sub
+        ' Stored as binary digits when IsConverteZPL=1, decoded as CarregaCodZPL does.
+        If vIsConvertZPL = 1 Then xZPL = String.Concat(Conversor.BinaryToArray(xZPL).Select(Function(b) ChrW(b)))
+        If eptPallet Then
+            If vPrinterDiretaPallet = 1 Then
+                EnviaZebra(xZPL, vIpZebraPallet, vPortaZebraPallet)
+            Else
+                ImprimeZPL(xZPL, vPrinterZebraPallet)
+            End If
+        ElseIf vPrinterDireta = 1 Then
+            EnviaZebra(xZPL, vIpZebra1, vPortaZebra1)
+        Else
+            ImprimeZPL(xZPL, vPrinterZebra1)
+        End If
+    End Sub
+    ''' <summary>
     ''' Double-clicking column 3 of a data row copies the label code.
     ''' </summary>
     Private Sub C1F4_DoubleClick(sender As Object, e As EventArgs) Handles C1F4.DoubleClick

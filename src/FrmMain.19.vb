@@ -392,19 +392,7 @@ Partial Public Class FrmMain
         xsql = "select * from usuarios where usuario = '" & DoubleApice(xUser) & "'"
         rst.Open(xsql, xcon, 1, -1)
         If rst.RecordCount > 0 Then
-          vNivel = IIf(IsDBNull(rst.Fields("nivel").Value), 0, rst.Fields("nivel").Value)
-          vUtente = xUser
-          BtLogin.Text = "Logout"
-          BtLogin.Image = My.Resources.lock_open
-          LblUser.Text = vUtente
-          ' Level 4 or higher enables both setting groups for the user who queued the start.
-          If vNivel >= 4 Then
-            GroupBox1.Enabled = True
-            GroupBox2.Enabled = True
-          Else
-            GroupBox1.Enabled = False
-            GroupBox2.Enabled = False
-          End If
+          EntraUsuario(xUser, rst)
         End If
         rst.Close()
         rst = Nothing
@@ -421,6 +409,50 @@ Partial Public Class FrmMain
     Catch ex As Exception
 
     End Try
+  End Sub
+  ''' <summary>
+  ''' Logs in xUser with the nivel of its usuarios row (rst).
+  ''' </summary>
+  Private Sub EntraUsuario(ByVal xUser As String, ByVal rst As ADODB.Recordset)
+    vNivel = IIf(IsDBNull(rst.Fields("nivel").Value), 0, rst.Fields("nivel").Value)
+    vUtente = xUser
+    BtLogin.Text = "Logout"
+    BtLogin.Image = My.Resources.lock_open
+    LblUser.Text = vUtente
+    ' Level 4 or higher enables both setting groups.
+    If vNivel >= 4 Then
+      GroupBox1.Enabled = True
+      GroupBox2.Enabled = True
+    Else
+      GroupBox1.Enabled = False
+      GroupBox2.Enabled = False
+    End If
+  End Sub
+  Private Sub LoginUsuario(ByVal xUser As String)
+    Dim cmd As New ADODB.Command
+    cmd.ActiveConnection = ConectarDB()
+    cmd.CommandText = "select nivel from usuarios where usuario = ?"
+    Dim rst As ADODB.Recordset = cmd.Execute(, New Object() {xUser})
+    If rst.EOF Then
+      MsgBox("Usuario nao cadastrado", MsgBoxStyle.Critical)
+    Else
+      EntraUsuario(xUser, rst)
+    End If
+    cmd.ActiveConnection.Close()
+  End Sub
+  ''' <summary>
+  ''' Login asks for the user; Logout returns to the "Sistema" user at level 0 that FrmMain_Load sets.
+  ''' </summary>
+  Private Sub BtLogin_Click(sender As Object, e As EventArgs) Handles BtLogin.Click
+    If BtLogin.Text = "Logout" Then
+      vUtente = "Sistema"
+      vNivel = 0
+      LblUser.Text = vUtente
+      BtLogin.Text = "Login"
+      BtLogin.Image = My.Resources.lock
+    Else
+      LoginUsuario(InputBox("Usuario"))
+    End If
   End Sub
   Private Sub TimerStartProd_Tick(sender As Object, e As EventArgs) Handles TimerStartProd.Tick
     ' Polls for queued starts only while production is stopped, that is, while the button shows

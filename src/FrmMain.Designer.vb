@@ -305,7 +305,7 @@ Partial Class FrmMain
         Me.TabPage1.Controls.Add(Me.Panel7)
         Me.TabPage1.Name = "TabPage1"
         Me.TabPage1.Text = "Produção"
-        Me.Panel7.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label36, Me.CbOrdemProd, Me.Label47, Me.CbEtiqueta, Me.Label16, Me.CbProduto, Me.BtStart, Me.BtFinOP, Me.Button5, Me.BtLogin, Me.BtProducaoManual, Me.Button3, Me.Button6, Me.BtCarregaMov, Me.BtProduzir, Me.BotaoProducao, Me.BtProduzirBigBag, Me.LblStart, Me.P1, Me.Label5, Me.LblProd, Me.Label52, Me.LblProdOP, Me.Label53, Me.LblProdPallet, Me.LblPalletRG, Me.LblBalanca, Me.Panel10, Me.LabelLinha, Me.ComboBoxLinha, Me.Panel9})
+        Me.Panel7.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label36, Me.CbOrdemProd, Me.Label47, Me.CbEtiqueta, Me.Label16, Me.CbProduto, Me.BtStart, Me.BtFinOP, Me.Button5, Me.BtLogin, Me.BtPrinter, Me.BtProducaoManual, Me.Button3, Me.Button6, Me.BtCarregaMov, Me.BtProduzir, Me.BotaoProducao, Me.BtProduzirBigBag, Me.LblStart, Me.P1, Me.Label5, Me.LblProd, Me.Label52, Me.LblProdOP, Me.Label53, Me.LblProdPallet, Me.LblPalletRG, Me.LblBalanca, Me.Panel10, Me.LabelLinha, Me.ComboBoxLinha, Me.Panel9})
         Me.Panel7.Dock = System.Windows.Forms.DockStyle.Left
         Me.Panel7.Name = "Panel7"
         Me.Panel7.Size = New Size(556, 640)
@@ -357,7 +357,7 @@ Partial Class FrmMain
         Me.BtLogin.ImageAlign = ContentAlignment.MiddleLeft
         Me.BtLogin.Location = New Point(416, 166)
         Me.BtLogin.Name = "BtLogin"
-        Me.BtLogin.Size = New Size(130, 46)
+        Me.BtLogin.Size = New Size(84, 46)
         Me.BtLogin.Text = "Login"
         Me.BtProducaoManual.Location = New Point(8, 218)
         Me.BtProducaoManual.Name = "BtProducaoManual"
@@ -862,11 +862,13 @@ Partial Class FrmMain
         Me.BtReset.Location = New Point(506, 130)
         Me.BtReset.Name = "BtReset"
         Me.BtReset.Visible = False
-        Me.Panel1.Controls.AddRange(New System.Windows.Forms.Control() {Me.BtPrinter, Me.BtDelImage})
+        Me.Panel1.Controls.AddRange(New System.Windows.Forms.Control() {Me.BtDelImage})
         Me.Panel1.Name = "Panel1"
         Me.Panel1.Visible = False
         Me.BtPrinter.Image = My.Resources.printer
         Me.BtPrinter.Name = "BtPrinter"
+        Me.BtPrinter.Location = New Point(502, 166)
+        Me.BtPrinter.Size = New Size(46, 46)
         Me.BtDelImage.Image = My.Resources.delete21
         Me.BtDelImage.Name = "BtDelImage"
         Me.TabPage6.Controls.Add(Me.Panel3)
