@@ -27,7 +27,7 @@ Partial Public Class FrmMain
             serverStream3 = clientSocket3.GetStream()
 
             ' The reader thread shows any printer reply in TxtDisplay3 while the job is open. It
-            ' is aborted once the socket closes.
+            ' ends by itself once the socket closes (aborting it just after Start crashes Mono).
             telnetThread3 = New System.Threading.Thread(AddressOf RunClient3)
             telnetThread3.Start()
 
@@ -52,7 +52,6 @@ Partial Public Class FrmMain
             End If
 
             If Not IsNothing(telnetThread3) Then
-                telnetThread3.Abort()
                 telnetThread3 = Nothing
             End If
 

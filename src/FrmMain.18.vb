@@ -404,12 +404,12 @@ Partial Public Class FrmMain
     Public Sub ReceiveMessages()
         Try
             Dim receiveBytes As Byte() = receivingUdpClient.Receive(RemoteIpEndPoint)
-            txtIP.Text = RemoteIpEndPoint.Address.ToString
+            Me.Invoke(Sub() txtIP.Text = RemoteIpEndPoint.Address.ToString)
 
             Dim binaryVal As System.Collections.BitArray = New System.Collections.BitArray(receiveBytes)
             Dim returnData As String = System.Text.Encoding.Unicode.GetString(receiveBytes)
 
-            TextBox1.Text = TextBox1.Text + Encoding.ASCII.GetChars(receiveBytes)
+            Me.Invoke(Sub() TextBox1.Text = TextBox1.Text + Encoding.ASCII.GetChars(receiveBytes))
 
             NewInitialize()
 

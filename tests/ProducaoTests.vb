@@ -1,0 +1,271 @@
+Imports ZenveVan
+Imports System.Net
+Imports System.Net.Sockets
+
+' Production on station 7 (J15-J33): devices played on 127.0.0.1, the operator's steps through the form.
+Public Class ProducaoTests
+    Private imp As Impressora
+
+    Private Shared Sub Conf(chave As String, valor As Object)
+        LeggeStr("Conexoes", chave)
+        If Not SalvaImp("Conexoes", chave, valor) Then ScriveStr("Conexoes", chave, valor, "System.String")
+    End Sub
+
+    ' Station 7 on line 1, printer 1 = imp, scale 1 on 127.0.0.1:portaBal (none when 0), order 5 of product 1
+    ' (1 to 2 kg) with layout 3: a serial and a weight field.
+    Private Sub Estacao(trigger As String, Optional portaBal As Integer = 0, Optional tipoBal As String = "Dinamica", Optional controlaPeso As Integer = 0, Optional udp As Integer = 0)
+        imp = New Impressora
+        Sql("delete from OpcoesForm", "delete from printers", "delete from balancas", "delete from OrdemProd", "delete from Produtos", "delete from etiquetas", "delete from etiquetasMov",
+            "delete from Producao", "delete from producaotempzpl", "delete from Estoque", "delete from Logs", "delete from startproducao", "delete from usuarios",
+            "insert into OpcoesForm (idOpcoesForm,Texto,IdLinhaProd,IdPrinter1,IdBalanca,IsControlaPeso,DivisorBalanca50KG,SinalTrigger) values (7,'Linha 1',1,1," & If(portaBal > 0, 1, 0) & "," & controlaPeso & ",1000,'" & trigger & "')",
+            "insert into printers (idPrinter,TipoPrinter,IP,Porta) values (1,'Rede','127.0.0.1'," & imp.Porta & ")",
+            "insert into balancas (idBalanca,tipoSocket,TipoCom,TipoBalanca,IP,Porta,pesagem) values (1,'Server','Rede','" & tipoBal & "','127.0.0.1'," & portaBal & ",'Gramas')",
+            "insert into etiquetas (idEtiquetas,nome,TipoEtiqueta,CodZPL) values (3,'Caixa',0,'^XA^FD@serial@^FS^FD@peso@^FS^XZ')",
+            "insert into etiquetasMov (idEtiquetas,campo,campoTipo,formato,origem,campoInterno,campoZPL) values (3,'Serial','String','','producao','rgproduto','@serial@'),(3,'Peso','String','','balanca','pesoformatado','@peso@')",
+            "insert into Produtos (idProduto,Descricao,Descricao3,idEtiquetas,PesoTolMin,PesoTolMax) values (1,'Arroz','Arroz',3,1,2)",
+            "insert into OrdemProd (idOrdemProd,NumeroOP,DataOP,IdProduto,IdLinhaProd,IdEtiquetas,QtPrevista) values (5,'OP5',now(),1,1,3,2)")
+        Conf("ProducaoAuto_7", 1) : Conf("IsEstocar_7", 1) : Conf("IsPaletizar_7", 0) : Conf("IsBalancaUDP_7", udp)
+        Conf("IsBotaoProducao_7", 0) : Conf("ISBalancaExtra_7", 0) : Conf("CLPS71200", 1) : Conf("ZPLForaPeso", "^XA^FD@forapeso@^FS^XZ")
+    End Sub
+
+    ' Shows the station; logged in at level 4 (as GetStartProducao sets it), order 5 selected and started when inicia.
+    Private Shared Function Abre(Optional inicia As Boolean = True) As FrmMain
+        Dim f As New FrmMain With {.Tag = 7}
+        f.Show()
+        If Not inicia Then Return f
+        vNivel = 4 : vUtente = "ana"
+        f.CbOrdemProd.SelectedIndex = 1
+        f.BtStart.PerformClick()
+        Assert.Equal("Stop", f.BtStart.Text)
+        Return f
+    End Function
+
+    Private Sub Fecha(f As FrmMain)
+        vNivel = 4
+        If f.BtStart.Text = "Stop" Then f.BtStart.PerformClick()
+        f.Close()
+        f.Dispose()
+        imp.Para()
+    End Sub
+
+    ' Pumps the form's messages until cond holds, for at most 5 s.
+    Private Shared Function Espera(cond As Func(Of Boolean)) As Boolean
+        Dim fim = Now.AddSeconds(5)
+        While Not cond() AndAlso Now < fim
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+        Return cond()
+    End Function
+
+    ' A network printer: the bytes of every connection are added to Recebido.
+    Private Class Impressora
+        Public ReadOnly Porta As Integer
+        Public Recebido As String = ""
+        Private ReadOnly l As New TcpListener(IPAddress.Loopback, 0)
+        Sub New()
+            l.Start()
+            Porta = CType(l.LocalEndpoint, IPEndPoint).Port
+            Dim t As New Threading.Thread(Sub()
+                                              Try
+                                                  While True
+                                                      Using c = l.AcceptTcpClient(), r As New IO.StreamReader(c.GetStream, Text.Encoding.ASCII)
+                                                          Dim s = r.ReadToEnd
+                                                          SyncLock Me
+                                                              Recebido &= s
+                                                          End SyncLock
+                                                      End Using
+                                                  End While
+                                              Catch
+                                              End Try
+                                          End Sub) With {.IsBackground = True}
+            t.Start()
+        End Sub
+        Function Etiquetas() As Integer
+            Return (Recebido.Length - Recebido.Replace("^XZ", "").Length) \ 3
+        End Function
+        Sub Para()
+            l.Stop()
+        End Sub
+    End Class
+
+    Private Shared Function Valor(sql As String) As Object
+        Dim c = Banco()
+        Dim rs As New ADODB.Recordset
+        rs.Open(sql, c, 1, -1)
+        Valor = If(rs.EOF, Nothing, rs.Fields(0).Value)
+        rs.Close()
+        c.Close()
+    End Function
+
+    Private Shared Function Escuta() As TcpListener
+        Escuta = New TcpListener(IPAddress.Loopback, 0)
+        Escuta.Start()
+    End Function
+
+    Private Shared Sub Envia(s As Socket, texto As String)
+        s.Send(Text.Encoding.ASCII.GetBytes(texto))
+    End Sub
+
+    Private Shared Function Porta(l As TcpListener) As Integer
+        Return CType(l.LocalEndpoint, IPEndPoint).Port
+    End Function
+
+    <Fact>
+    Public Sub BalancaTcpRejeitaForaDoPesoEProduzComEtiqueta()
+        Dim bal = Escuta()
+        Estacao("Balanca", Porta(bal), controlaPeso:=1)
+        Dim f = Abre()
+        Try
+            Assert.Equal(7, CInt(Valor("select semaforo from OrdemProd where idOrdemProd=5")))
+            Using s = bal.AcceptSocket()
+                Envia(s, "  2500 g" & vbCrLf)
+                Assert.True(Espera(Function() imp.Etiquetas = 1), imp.Recebido)
+                Assert.Equal("^XA^FDPeso acima: " & Format(2.5, "N2") & "^FS^XZ", imp.Recebido)
+                Assert.Null(Valor("select Etiqueta from Producao"))
+                Envia(s, "  1250 g" & vbCrLf)
+                Assert.True(Espera(Function() imp.Etiquetas = 2), imp.Recebido)
+            End Using
+            Dim serial As String = Valor("select Etiqueta from Producao where IdOrdemProd=5 and PesoBalanca=1.25 and idTerminal=7")
+            Assert.Equal(Format(Now, "yyMMdd") & "0100001", serial)
+            Dim zpl = "^XA^FD" & serial & "^FS^FD01250^FS^XZ"
+            Assert.EndsWith(zpl, imp.Recebido)
+            Assert.Equal(zpl, Valor("select CodZPL from producaotempzpl"))
+            Assert.Equal(1.25, CDbl(Valor("select Peso from Estoque where Etiqueta='" & serial & "'")))
+            Assert.Equal(serial, f.C1F2(1, "dados"))
+            Assert.Equal("1/2", f.LblProdOP.Text)
+            Assert.Equal(2, CInt(Valor("select idStatusOP from OrdemProd")))
+        Finally
+            Fecha(f)
+            bal.Stop()
+        End Try
+        Assert.Equal(0, CInt(Valor("select semaforo from OrdemProd where idOrdemProd=5")))
+        Assert.Equal("ProducaoI ProducaoF", Valor("select group_concat(Evento order by idLogs separator ' ') from Logs where Tipo='LogStart'"))
+    End Sub
+
+    <Fact>
+    Public Sub BalancaUdpProduz()
+        Dim livre As New UdpClient(0)
+        Dim p = CType(livre.Client.LocalEndPoint, IPEndPoint).Port
+        livre.Close()
+        Estacao("Balanca", p, udp:=1)
+        Dim f = Abre()
+        Try
+            Using u As New UdpClient
+                For Each q In {"  1500 g", "  1600 g"}
+                    u.Send(Text.Encoding.ASCII.GetBytes(q & vbCrLf), 10, "127.0.0.1", p)
+                    Assert.True(Espera(Function() imp.Recebido.Contains(q.Trim.Replace(" g", "^FS^XZ"))), imp.Recebido)
+                Next
+            End Using
+            Assert.Equal("1.5 1.6", Valor("select group_concat(PesoBalanca order by idProducao separator ' ') from Producao"))
+        Finally
+            f.receivingUdpClient.Close()
+            Fecha(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BalancaIntermitenteProduzUmaVezPorCarga()
+        Dim bal = Escuta()
+        Estacao("Balanca", Porta(bal), "Sacaria")
+        Dim f = Abre()
+        Try
+            Using s = bal.AcceptSocket()
+                ' Stable ('p') loads of 1250 and 1260 g, an empty pan, a load in motion, then a new stable load.
+                For Each q In {"p  001250", "p  001260", "p  000005", "   001400", "p  001300"}
+                    Envia(s, Chr(2) & "A" & Chr(16) & q & Chr(3))
+                    Dim fim = Now.AddMilliseconds(300)
+                    Espera(Function() Now > fim)
+                Next
+                Assert.True(Espera(Function() imp.Etiquetas = 2), imp.Recebido)
+            End Using
+            Assert.Equal("1.25 1.3", Valor("select group_concat(PesoBalanca order by idProducao separator ' ') from Producao"))
+        Finally
+            Fecha(f)
+            bal.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BotaoEProducaoManualComPesoDigitado()
+        Dim bal = Escuta()
+        Estacao("Manual", Porta(bal))
+        Conf("IsBotaoProducao_7", 1)
+        Dim f = Abre()
+        f.C1Peso.Value = 1200
+        f.BotaoProducao.PerformClick()
+        Assert.False(f.BotaoProducao.Enabled)
+        Dim t As New Timer With {.Interval = 50, .Enabled = True}
+        AddHandler t.Tick, Sub()
+                               Dim d = Application.OpenForms.OfType(Of FrmProducaoManual).FirstOrDefault
+                               If d Is Nothing OrElse Not d.Visible Then Return
+                               t.Stop()
+                               d.C1Peso.Text = "1500"
+                               Chama(d, "C1Peso_KeyPress", d.C1Peso, New KeyPressEventArgs(ChrW(13)))
+                           End Sub
+        Try
+            f.BtProducaoManual.PerformClick()
+            Assert.True(Espera(Function() imp.Etiquetas = 3), imp.Recebido)
+            Assert.Equal("1.2 1.5 1.5", Valor("select group_concat(PesoBalanca order by idProducao separator ' ') from Producao"))
+            Assert.Equal(1, CInt(Valor("select count(*) from Logs where Tipo='Producao Manual'")))
+            Assert.Equal(0, vIsPrinterManual)
+        Finally
+            t.Dispose()
+            Fecha(f)
+            bal.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FilaIniciaEOrdemFinalizadaPara()
+        Estacao("Manual")
+        Sql("insert into usuarios (usuario,nivel) values ('bia',4)", "insert into startproducao (IdOrdemProd,Usuario,statusExecucao,datahora) values (5,'bia',1,now())")
+        vNivel = 0
+        Dim f = Abre(False)
+        Try
+            Chama(f, "TimerStartProd_Tick", Nothing, Nothing)
+            Assert.Equal("Stop", f.BtStart.Text)
+            Assert.Equal("bia", vUtente)
+            Assert.Equal(4, vNivel)
+            Assert.Equal(5, CType(f.CbOrdemProd.SelectedItem, CaricaCombo).Valor)
+            Assert.Equal(3, CType(f.CbEtiqueta.SelectedItem, CaricaCombo).Valor)
+            Assert.Equal(2, CInt(Valor("select statusExecucao from startproducao")))
+            Assert.Equal(7, CInt(Valor("select semaforo from OrdemProd")))
+            f.Ck03.Checked = True
+            Assert.True(Espera(Function() imp.Recebido.Contains("^XZ")), imp.Recebido)
+            Sql("update OrdemProd set idStatusOP=3")
+            Chama(f, "TimerClock_Tick", Nothing, Nothing)
+            Assert.Equal("Start", f.BtStart.Text)
+            Assert.Equal(0, CInt(Valor("select semaforo from OrdemProd")))
+            Assert.Null(Valor("select 1 from startproducao"))
+        Finally
+            Fecha(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EntradasBigBagBalanca50KgEBalancasExtraProduzemAteQuantidadeExata()
+        Dim ext = Escuta()
+        Estacao("Entrada")
+        Sql("update OpcoesForm set TempoBigBag=100", "update OrdemProd set QtPrevista=5, QuantExata=1")
+        Conf("ISBalancaExtra_7", 1) : Conf("IPBalancaExtra01_7", "127.0.0.1") : Conf("PortaBalancaExtra01_7", Porta(ext))
+        Dim f = Abre()
+        Try
+            f.Ck03.Checked = True
+            f.Ck05.Checked = True
+            f.Ck06.Checked = True
+            Assert.True(Espera(Function() imp.Etiquetas = 3 AndAlso Not f.TimerBigBag.Enabled), imp.Recebido)
+            Using s = ext.AcceptSocket()
+                Envia(s, "50.3 kg" & vbCrLf & "50.3 kg" & vbCrLf)
+                Assert.True(Espera(Function() f.TextBoxBalanca01.ValorPesoEstavel = 50.3))
+            End Using
+            f.Ck08.Checked = True
+            f.TxtSerialBalanca50KG.Text = "00000001800=p"
+            Assert.True(Espera(Function() imp.Etiquetas = 5 AndAlso f.BtStart.Text = "Start"), imp.Recebido)
+            Assert.Equal("0 0 0 50.3 1.8", Valor("select group_concat(PesoBalanca order by idProducao separator ' ') from Producao"))
+        Finally
+            Fecha(f)
+            ext.Stop()
+        End Try
+    End Sub
+End Class
