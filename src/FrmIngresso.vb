@@ -701,8 +701,8 @@ Public Class FrmIngresso
                 "left join Pallet on Producao.IdPallet = Pallet.idPallet where ordemProd.idStatusOP = 3  and (Pallet.Fechado = 1 or producao.idpallet = 0);"
 
             End If
-            conDB.Execute(sSQL)
             conDB.Execute(sSQL1)
+            conDB.Execute(sSQL)
 
 
             ' Moves rejected rows up to the start of the previous day. The insert must run before
