@@ -4,9 +4,12 @@
 set -e
 cd "$(dirname "$0")/.."
 cnf=/etc/mysql/mariadb.conf.d/99-zenvevan.cnf
-if [ ! -f $cnf ]; then
-  # The code spells table names in mixed case.
-  printf '[mysqld]\nlower_case_table_names=1\n' > $cnf
+# The code spells table names in mixed case; each station and test opens many connections.
+want='[mysqld]
+lower_case_table_names=1
+max_connections=1000'
+if [ "$(cat $cnf 2>/dev/null)" != "$want" ]; then
+  echo "$want" > $cnf
   mysqladmin ping >/dev/null 2>&1 && mysqladmin shutdown && sleep 2
 fi
 if ! mysqladmin ping >/dev/null 2>&1; then
