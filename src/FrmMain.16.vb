@@ -238,7 +238,7 @@ Partial Public Class FrmMain
                 ' In RG mode only labels of 19, 13 or 9 characters are checked against the
                 ' database. Any other length is rejected as unread or as not a product RG.
                 If strLidoOriginal.Length = 19 Or strLidoOriginal.Length = 13 Or strLidoOriginal.Length = 9 Then
-                    Dim confereRG As String = ConfereRG(strLidoOriginal)
+                    Dim confereRG As String = ModuloSupervisorio.ConfereRG(strLidoOriginal)
                     If confereRG = "NOT EXIST" Then
                         RegistraRejeito("RG NAO EXISTE", strLidoOriginal)
                         If vIsRejeitoLeitor >= 1 Then

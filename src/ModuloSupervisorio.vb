@@ -241,6 +241,37 @@ Module ModuloSupervisorio
     End Sub
 
     ''' <summary>
+    ''' RG check of a read label: NOT EXIST, JA VENDIDO, PALLET FECHADO, JA CONFERIDO, OP FECHADA (order status 3),
+    ''' ERRO on a database error, else OK after marking it Conferido in Producao and Estoque.
+    ''' </summary>
+    Public Function ConfereRG(codigo As String) As String
+        Try
+            Dim con As ADODB.Connection = ConectarDB()
+            Dim rs As ADODB.Recordset = Consulta(con, "select Producao.Conferido,Producao.Vendido,Producao.PalletFechado,OrdemProd.idStatusOP from Producao left join OrdemProd on OrdemProd.idOrdemProd = Producao.IdOrdemProd where Producao.Etiqueta = ?", codigo)
+            ConfereRG = "OK"
+            If rs.EOF Then
+                ConfereRG = "NOT EXIST"
+            ElseIf Val(rs.Fields("Vendido").Value & "") = 1 Then
+                ConfereRG = "JA VENDIDO"
+            ElseIf Val(rs.Fields("PalletFechado").Value & "") = 1 Then
+                ConfereRG = "PALLET FECHADO"
+            ElseIf Val(rs.Fields("Conferido").Value & "") = 1 Then
+                ConfereRG = "JA CONFERIDO"
+            ElseIf Val(rs.Fields("idStatusOP").Value & "") = 3 Then
+                ConfereRG = "OP FECHADA"
+            End If
+            rs.Close()
+            If ConfereRG = "OK" Then
+                Consulta(con, "update Producao set LeituraBarcode = ?,DataHoraLeitura = ?,Conferido = 1 where Etiqueta = ?", codigo, Now, codigo)
+                Consulta(con, "update Estoque set Conferido = 1 where Etiqueta = ?", codigo)
+            End If
+            con.Close()
+        Catch ex As Exception
+            Return "ERRO"
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Pallet label from the vZPLEtiquetaPallet template: 999999999999999999 = RGPallet as 18 digits,
     ''' @barcode@ = RGPallet, @quant@ = QtCaixas, @produto@ / @produto2@ as in BackPrinter, then every
     ''' campozpl of the grid replaced by its dados, as on the unit label.
