@@ -6,6 +6,7 @@ bash scripts/install.sh
 bash scripts/db.sh
 dotnet build src/ZenveVan.vbproj -v q -nologo
 cd src/bin/Debug/net48
-run=(env MONO_IOMAP=all mono ZenveVan.exe "$@")
+# The program reads numbers and dates as its Brazilian users write them.
+run=(env MONO_IOMAP=all LANG=pt_BR.UTF-8 mono ZenveVan.exe "$@")
 if [ -z "$DISPLAY" ]; then run=(xvfb-run -a "${run[@]}"); fi
 exec "${run[@]}"

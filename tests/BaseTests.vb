@@ -77,7 +77,9 @@ Public Class BaseTests
     End Sub
 
     Private Shared Function Roda(cmd As String, args As String) As String
-        Dim p = Process.Start(New ProcessStartInfo(cmd, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim i As New ProcessStartInfo(cmd, args) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        i.EnvironmentVariables("LC_ALL") = "C"
+        Dim p = Process.Start(i)
         Dim saida = p.StandardOutput.ReadToEndAsync()
         p.WaitForExit(10000)
         Return If(saida.Wait(1000), saida.Result, "")

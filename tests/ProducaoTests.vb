@@ -15,7 +15,7 @@ Public Class ProducaoTests
     ' (1 to 2 kg) with layout 3: a serial and a weight field.
     Private Sub Estacao(trigger As String, Optional portaBal As Integer = 0, Optional tipoBal As String = "Dinamica", Optional controlaPeso As Integer = 0, Optional udp As Integer = 0)
         imp = New Impressora
-        vIsConvertZPL = 0 ' FrmIngresso_Load (InicioTests) leaves its default 1
+        vIsConvertZPL = 0 : vTolPesoVar = 0.5 ' FrmIngresso_Load (InicioTests) leaves others
         Sql("delete from OpcoesForm", "delete from printers", "delete from balancas", "delete from OrdemProd", "delete from Produtos", "delete from etiquetas", "delete from etiquetasMov",
             "delete from Producao", "delete from producaotempzpl", "delete from Estoque", "delete from Logs", "delete from startproducao", "delete from usuarios",
             "insert into OpcoesForm (idOpcoesForm,Texto,IdLinhaProd,IdPrinter1,IdBalanca,IsControlaPeso,DivisorBalanca50KG,SinalTrigger) values (7,'Linha 1',1,1," & If(portaBal > 0, 1, 0) & "," & controlaPeso & ",1000,'" & trigger & "')",
