@@ -1,0 +1,307 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports ZenveVan
+
+''' <summary>
+''' Outputs, PLC, scale UDP, Mecalux export and the UDP listener (issue 10 groups 6-8), run through station 61
+''' (order, product and layout 61, printer 61 on a TcpListener), and the rules of ModuloSupervisorio they rest on.
+''' </summary>
+Public Class SaidasTests
+    Private Shared ReadOnly PLC As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PLC_127.0.0.1.txt")
+
+    Private Shared Sub Conf(ParamArray kv() As String)
+        LeggeStr("Conexoes", "CLPS71200")
+        For i = 0 To kv.Length - 1 Step 2
+            Dim t = If(kv(i) = "PastaExportacao" OrElse kv(i) = "XMLPalletInCompleto", "Mecalux", "Conexoes")
+            If Not SalvaImp(t, kv(i), kv(i + 1)) Then ScriveStr(t, kv(i), kv(i + 1), "System.String")
+        Next
+    End Sub
+
+    ' Seeds station 61 and shows its FrmMain; ajustes override the base settings.
+    Private Shared Function Estacao(trigger As String, impressora As TcpListener, ParamArray ajustes() As String) As FrmMain
+        Conf("CLPS71200", "1", "IpCLP", "127.0.0.1", "TempoPulsoCLP", "50", "ProducaoAuto_61", "1", "IsBalancaUDP_61", "0",
+             "IsEnviarDadosBalancaUDP_61", "0", "CriarEtiquetaMecalux", "0", "BufferOnStart", "0", "ISBalancaExtra_61", "0", "IsSinalImpressao_61", "0")
+        Conf(ajustes)
+        vIsPortaSerialPlaca = 2 : vIsConvertZPL = 0 : vSerialNumerico = 0 : vIsPrinterManual = 0 : apenasImpressao = False
+        Array.Clear(xEntradas, 0, xEntradas.Length)
+        xEntradas(1) = True
+        Dim porta = If(impressora Is Nothing, 9, CType(impressora.LocalEndpoint, IPEndPoint).Port)
+        Sql("delete from OpcoesForm where idOpcoesForm=61", "delete from printers where idPrinter=61", "delete from balancas where idBalanca=61",
+            "delete from etiquetas where idEtiquetas=61", "delete from Produtos where idProduto=61", "delete from OrdemProd where idOrdemProd=61",
+            "delete from Producao where IdOrdemProd=61",
+            "insert into OpcoesForm (idOpcoesForm,Texto,Terminal,IdLinhaProd,IdPrinter1,IdBalanca,SaidaRejeito,TempoRejeito,SinalTrigger) values (61,'L61','T61',61,61,61,2,300,'" & trigger & "')",
+            "insert into printers (idPrinter,TipoPrinter,IP,Porta) values (61,'Rede','127.0.0.1'," & porta & ")",
+            "insert into balancas (idBalanca,tipoSocket,TipoCom,TipoBalanca,IP,Porta) values (61,'Server','Rede','Dinamica','127.0.0.1',9)",
+            "insert into etiquetas (idEtiquetas,nome,TipoEtiqueta,CodZPL) values (61,'E61',0,'^XA^FDL61^FS^XZ')",
+            "insert into Produtos (idProduto,Codigo,Descricao,Descricao3,idEtiquetas,FormatoBalanca) values (61,'P61','Prod 61','Prod 61',61,'FMT;P61')",
+            "insert into OrdemProd (idOrdemProd,NumeroOP,Lote,DataOP,IdProduto,IdLinhaProd,IdEtiquetas,QtPrevista) values (61,'OP61','L61',now(),61,61,61,10)")
+        Dim f As New FrmMain With {.Tag = 61}
+        f.Show()
+        Return f
+    End Function
+
+    Private Shared Sub Inicia(f As FrmMain)
+        f.CbOrdemProd.SelectedIndex = 1
+        vNivel = 5
+        Chama(f, "BtStart_Click", Nothing, Nothing)
+        Assert.Equal("Stop", f.BtStart.Text)
+    End Sub
+
+    Private Shared Sub Fecha(f As FrmMain)
+        vNivel = 5
+        If f.BtStart.Text = "Stop" Then Chama(f, "BtStart_Click", Nothing, Nothing)
+        f.Close()
+    End Sub
+
+    Private Shared Function Espera(cond As Func(Of Boolean)) As Boolean
+        Dim fim = Now.AddSeconds(5)
+        Do Until cond() OrElse Now > fim
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        Return cond()
+    End Function
+
+    ' What one connection to the printer brought ("" when none came).
+    Private Shared Function Impresso(l As TcpListener) As String
+        If Not Espera(Function() l.Pending) Then Return ""
+        Using c = l.AcceptTcpClient(), r As New IO.StreamReader(c.GetStream)
+            Return r.ReadToEnd
+        End Using
+    End Function
+
+    Private Shared Function Impressora() As TcpListener
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Return l
+    End Function
+
+    Private Shared Function Memoria() As String
+        Return If(IO.File.Exists(PLC), IO.File.ReadAllText(PLC), "")
+    End Function
+
+    <Fact>
+    Public Sub J51_AcionarEApagarSaidaPeloPainel()
+        Dim f = Estacao("", Nothing)
+        Try
+            f.NumericUpDown1.Value = 3
+            Chama(f, "Button1_Click", Nothing, Nothing)
+            Assert.True(xSaidas(3))
+            Assert.Equal(Color.DarkOrange, f.Bt3.BackColor)
+            Using i As New FrmIngresso
+                Assert.Equal(New Byte() {4, 0}, CType(Chama(i, "GetBytesPortas"), Byte()))
+            End Using
+            Chama(f, "Button2_Click", Nothing, Nothing)
+            Assert.False(xSaidas(3))
+        Finally
+            Fecha(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J45_RejeitoPulsaSaidaEBitM201()
+        IO.File.Delete(PLC)
+        Dim f = Estacao("", Nothing, "TempoPulsoCLP", "300")
+        Try
+            f.BackRejeito.RunWorkerAsync()
+            Assert.True(Espera(Function() xSaidas(2)))
+            Assert.True(Espera(Function() Memoria.Contains("M20.1=1")))
+            Assert.True(Espera(Function() Not xSaidas(2) AndAlso Memoria.Contains("M20.1=0")))
+        Finally
+            Fecha(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J30_BitDB10DoCLPImprimeEDepoisReimprime()
+        IO.File.Delete(PLC)
+        Dim p = Impressora()
+        Dim f = Estacao("Entrada CLP", p)
+        Try
+            Inicia(f)
+            IO.File.WriteAllText(PLC, "DB10.DBX0.0=1")
+            Chama(f, "timerS71200_Tick", Nothing, Nothing)
+            Chama(f, "timerS71200_Tick", Nothing, Nothing)
+            Assert.Equal("^XA^FDL61^FS^XZ", Impresso(p))
+            IO.File.WriteAllText(PLC, "DB10.DBX0.0=0")
+            Chama(f, "timerS71200_Tick", Nothing, Nothing)
+            IO.File.WriteAllText(PLC, "DB10.DBX0.0=1")
+            Chama(f, "timerS71200_Tick", Nothing, Nothing)
+            Assert.Equal("^XA^FDL61^FS^XZ", Impresso(p))
+            Dim c = Banco()
+            Assert.Equal(1, CInt(c.Execute("select count(*) from Producao where IdOrdemProd=61").Fields(0).Value))
+            c.Close()
+        Finally
+            Fecha(f)
+            p.Stop()
+        End Try
+    End Sub
+
+    ' Modbus TCP peer: function 1 answers the coils, function 5 sets one and is echoed.
+    Private coils(3) As Boolean
+    Private escritas As New Concurrent.ConcurrentQueue(Of String)
+
+    Private Sub PeerModbus(l As TcpListener)
+        Try
+            Do
+                Using c = l.AcceptTcpClient(), s = c.GetStream()
+                    Dim q(11) As Byte
+                    While s.Read(q, 0, 12) = 12
+                        Dim a = q(8) * 256 + q(9)
+                        If q(7) = 5 Then
+                            coils(a) = q(10) = &HFF
+                            escritas.Enqueue(a & "=" & coils(a))
+                            s.Write(q, 0, 12)
+                        Else
+                            Dim b = 0
+                            For i = 0 To q(11) - 1
+                                If coils(a + i) Then b = b Or 1 << i
+                            Next
+                            s.Write({q(0), q(1), 0, 0, 0, 4, q(6), 1, 1, CByte(b)}, 0, 10)
+                        End If
+                    End While
+                End Using
+            Loop
+        Catch
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J31_SensorDaLinha1NoModbusImprimeEPulsaReset()
+        Dim p = Impressora()
+        Dim m As New TcpListener(IPAddress.Loopback, 0)
+        m.Start()
+        Dim t As New Threading.Thread(Sub() PeerModbus(m)) With {.IsBackground = True}
+        t.Start()
+        Dim f = Estacao("Manual", p, "CLPS71200", "0", "PortaCLP", CType(m.LocalEndpoint, IPEndPoint).Port.ToString)
+        Try
+            Inicia(f)
+            coils(0) = True
+            Assert.True(Espera(Function() escritas.Contains("1=True")))
+            coils(0) = False
+            Assert.Equal("^XA^FDL61^FS^XZ", Impresso(p))
+            Assert.True(Espera(Function() escritas.Contains("1=False")))
+        Finally
+            Fecha(f)
+            m.Stop()
+            p.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J14_FormatoDoProdutoVaiPorUDPParaABalanca()
+        Using u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
+            u.Client.ReceiveTimeout = 5000
+            Dim f = Estacao("", Nothing, "IsEnviarDadosBalancaUDP_61", "1", "PortaEnvioParaBalancaUDP_61", CType(u.Client.LocalEndPoint, IPEndPoint).Port.ToString)
+            Try
+                f.CbOrdemProd.SelectedIndex = 1
+                Assert.Equal("FMT;P61" & vbCr & vbCr, Text.Encoding.ASCII.GetString(u.Receive(Nothing)))
+            Finally
+                Fecha(f)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J54_MecaluxGravaXMLRegistraEImprimeEtiqueta()
+        Dim pasta = IO.Path.Combine(IO.Path.GetTempPath, "zv_mecalux_61")
+        If IO.Directory.Exists(pasta) Then IO.Directory.Delete(pasta, True)
+        IO.Directory.CreateDirectory(pasta)
+        Dim p = Impressora()
+        Dim f = Estacao("", p, "PastaExportacao", pasta, "ZPLEtiquetaPallet", "^XA^FD999999999999999999|@barcode@|@produto@^FS^XZ",
+                        "XMLPalletInCompleto", "<ASN s=""@serial@"" c=""@codigo@"" q=""@quant@"" u=""@um@"" l=""@lote@"" d=""@data@"" t=""@status@""/>")
+        Try
+            Sql("insert into Producao (idProducao,Etiqueta,IdOrdemProd,idProduto,LoteProd,VencProd,xCodigo) values (6100,'RG61',61,61,'L9','2027-01-31','C61')")
+            Chama(f, "CarregaDadosParaMecalux", 6100L, 1, "BIN")
+            Dim c = Banco()
+            Dim serial = Format(CLng(c.Execute("select max(idMecaLux) from mecalux").Fields(0).Value), "000000000000000000")
+            Dim xml = "<ASN s=""" & serial & """ c=""C61"" q=""01"" u=""CX"" l=""L9"" d=""2027-01-31T00:00:00Z"" t=""BIN""/>"
+            Assert.Equal(xml, IO.File.ReadAllText(IO.Directory.GetFiles(pasta, "ASN01*000.xml").Single))
+            Assert.Equal(xml, c.Execute("select CodXML from MecaluxXML where idMecaLux=" & CLng(serial)).Fields(0).Value)
+            Assert.Equal(1, CInt(c.Execute("select vistomecalux from Producao where idProducao=6100").Fields(0).Value))
+            c.Close()
+            Assert.Equal("^XA^FD" & serial & "|RG61|P61 - Prod 61^FS^XZ", Impresso(p))
+        Finally
+            Fecha(f)
+            p.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UDPListenerImprimeODatagrama()
+        Dim saida As New IO.StringWriter, antes = Console.Out
+        Console.SetOut(saida)
+        Try
+            Dim t As New Threading.Thread(Sub() UDPListener.Main()) With {.IsBackground = True}
+            t.Start()
+            Espera(Function() saida.ToString.Contains("Waiting"))
+            Using u As New UdpClient
+                u.Send({104, 105}, 2, "127.0.0.1", 11000)
+            End Using
+            Assert.True(Espera(Function() saida.ToString.Contains("from 127.0.0.1:")))
+            Assert.True(Espera(Function() saida.ToString.Contains("hi")))
+        Finally
+            Console.SetOut(antes)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegrasDeTextoESaidas()
+        Assert.Equal("1", GetDigitoVerificadorGS1("400638133393"))
+        Assert.Equal("2", GetDigitoVerificadorGS1("03600029145"))
+        Assert.Equal("0", GetDigitoVerificadorGS1("00614141123456789"))
+        Assert.Equal("d''Avila", DoubleApice("d'Avila"))
+        Assert.Equal("", DoubleApice(DBNull.Value))
+        Assert.Equal(2, TransformaSaida("B"))
+        Assert.Equal(16, TransformaSaida("p"))
+        Assert.Equal("3+4", GetEntrePalavras("x{SUM_3+4}y", "{SUM_", "}"))
+        Assert.Equal("", GetEntrePalavras("x{SUM_3+4", "{SUM_", "}"))
+        Assert.Equal("", GetEntrePalavras("x3+4}", "{SUM_", "}"))
+    End Sub
+
+    <Fact>
+    Public Sub SeriaisSeguemOMaiorExistenteDoSeuPrefixo()
+        Dim d As New Date(2031, 3, 7)
+        Sql("delete from Producao where Etiqueta like '3103076%' or Etiqueta like '20310307%' or Etiqueta like '98765432%'",
+            "delete from ProducaoArc where Etiqueta like '3103076%'", "delete from Pallet where RGPallet like '31%' or RGPallet like '20310307%'",
+            "insert into Producao (Etiqueta) values ('3103076100041'),('3103076299999'),('2031030700010000009'),('987654320')",
+            "insert into ProducaoArc (Etiqueta) values ('3103076100057')",
+            "insert into Pallet (RGPallet) values ('310660041'),('310307000009'),('2031030700610000004')")
+        Assert.Equal("3103076100058", GetProgressivo12(d, 61))
+        Assert.Equal("3103076300001", GetProgressivo12(d, 63))
+        Assert.Equal("2031030700010000010", GetProgressivo(d, 1))
+        Assert.Equal("987654321", GetProgressivo09(61, 61))
+        Assert.Equal("310660042", GetProgressivoPallet_09(d))
+        Assert.Equal("310307000010", GetProgressivoPallet_12(d))
+        Assert.Equal("2031030700610000005", GetProgressivoPallet(d, 61))
+    End Sub
+
+    <Fact>
+    Public Sub EtiquetaGravadaEmBinarioVoltaIgual()
+        Dim zpl = "^XA^FH^FDPão ~ 10,5kg^FS^XZ"
+        Sql("delete from etiquetas where idEtiquetas=62", "insert into etiquetas (idEtiquetas,nome,CodZPL) values (62,'B62','" & Conversor.StringToBinary(zpl, " ") & "')")
+        vIsConvertZPL = 1
+        Using f As New FrmMain
+            Chama(f, "CarregaCodZPL", 62L)
+            Assert.Equal(zpl, f.GetType.GetField("xyCodigoZPL", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f).ToString)
+        End Using
+        vIsConvertZPL = 0
+    End Sub
+
+    <Fact>
+    Public Sub MensagemDaBalancaSoSaiCompletaNoCR()
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Using t As New TcpClient("127.0.0.1", CType(l.LocalEndpoint, IPEndPoint).Port)
+            Dim c As New ConnectedClient(t), avisos = 0
+            AddHandler c.PropertyChanged, Sub() avisos += 1
+            c.AppendData(Text.Encoding.ASCII.GetBytes("12,5kgXX"), 6)
+            Assert.Equal("", c.Text)
+            c.AppendData({13, 0}, 1)
+            Assert.Equal("12,5kg" & vbCr, c.Text)
+            Assert.Equal(1, avisos)
+            Assert.Empty(c.Received)
+        End Using
+        l.Stop()
+    End Sub
+End Class
