@@ -805,6 +805,8 @@ Partial Class FrmMain
         Me.TxtDisplay.Location = New Point(620, 8)
         Me.TxtDisplay.Multiline = True
         Me.TxtDisplay.Name = "TxtDisplay"
+        Me.clientBindingSource.DataSource = GetType(ConnectedClient)
+        Me.TxtDisplay.DataBindings.Add("Text", Me.clientBindingSource, "Text", False, DataSourceUpdateMode.Never)
         Me.TxtDisplay.ScrollBars = ScrollBars.Vertical
         Me.TxtDisplay.Size = New Size(300, 90)
         Me.TextBox1.Location = New Point(928, 8)
