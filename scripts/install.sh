@@ -2,7 +2,7 @@
 # Installs what a fresh Debian machine lacks to build, run and test ZenveVan.
 set -e
 need=()
-for p in mono-complete xvfb mariadb-server socat cups cups-bsd; do
+for p in mono-complete xvfb xauth fonts-dejavu-core mariadb-server socat cups cups-bsd; do
   dpkg -s "$p" >/dev/null 2>&1 || need+=("$p")
 done
 if [ ${#need[@]} -gt 0 ]; then
