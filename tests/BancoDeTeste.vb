@@ -45,4 +45,28 @@ Public Module BancoDeTeste
         Dim f = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
         Return alvo.GetType.GetMethod(nome, f).Invoke(alvo, args)
     End Function
+
+    ''' <summary>Sets a key of Configuracao.xml as the program reads it, adding it when missing.</summary>
+    Public Sub Conf(chave As String, valor As Object, Optional tabela As String = "Conexoes")
+        LeggeStr(tabela, chave)
+        If Not SalvaImp(tabela, chave, valor) Then ScriveStr(tabela, chave, valor, "System.String")
+    End Sub
+
+    ''' <summary>The first column of the first row, or Nothing.</summary>
+    Public Function Valor(sql As String) As Object
+        Dim c = Banco(), rs As New ADODB.Recordset
+        rs.Open(sql, c, 1, -1)
+        Valor = If(rs.EOF, Nothing, rs.Fields(0).Value)
+        rs.Close() : c.Close()
+    End Function
+
+    ''' <summary>Pumps the forms' messages until cond holds, for at most segundos.</summary>
+    Public Function Espera(cond As Func(Of Boolean), Optional segundos As Integer = 5) As Boolean
+        Dim fim = Now.AddSeconds(segundos)
+        While Not cond() AndAlso Now < fim
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+        Return cond()
+    End Function
 End Module

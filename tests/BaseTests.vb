@@ -85,27 +85,19 @@ Public Class BaseTests
         Return If(saida.Wait(1000), saida.Result, "")
     End Function
 
-    Private Shared Function Espera(condicao As Func(Of Boolean)) As Boolean
-        For i = 1 To 40
-            If condicao() Then Return True
-            Threading.Thread.Sleep(250)
-        Next
-        Return False
-    End Function
-
     <Fact>
     Public Sub ImprimeZPLEntregaAEtiquetaPelaFilaCups()
         If Not IO.File.Exists("/usr/sbin/lpadmin") OrElse Not IO.File.Exists("/usr/sbin/cupsd") Then Return
         If Not Roda("lpstat", "-r").Contains("is running") Then
             Process.Start(New ProcessStartInfo("/usr/sbin/cupsd") With {.UseShellExecute = False}).WaitForExit(10000)
-            Assert.True(Espera(Function() Roda("lpstat", "-r").Contains("is running")))
+            Assert.True(Espera(Function() Roda("lpstat", "-r").Contains("is running"), 10))
         End If
         Dim l As New TcpListener(IPAddress.Loopback, 0)
         l.Start()
         Roda("/usr/sbin/lpadmin", "-p ZvTeste -E -v socket://127.0.0.1:" & CType(l.LocalEndpoint, IPEndPoint).Port)
         Try
             ' Mono reads the printer list again only here, as FrmProducaoManual_Load does.
-            Assert.True(Espera(Function() Printing.PrinterSettings.InstalledPrinters.Cast(Of String).Contains("ZvTeste")))
+            Assert.True(Espera(Function() Printing.PrinterSettings.InstalledPrinters.Cast(Of String).Contains("ZvTeste"), 10))
             vIsAlteraZplAcentos = 1
             Assert.True(ImprimeZPL("^XA^FO20,20^A0N,30,30^FH\^FDLote 42 Açúcar^FS^XZ", "ZvTeste"))
             Dim t = l.AcceptTcpClientAsync()

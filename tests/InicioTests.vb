@@ -6,10 +6,6 @@ Imports System.Net.Sockets
 Public Class InicioTests
     Private Const Chave As String = "<ENCRYPTION_KEY>"
 
-    Private Sub Conf(k As String, v As Object)
-        If LeggeStr("Conexoes", k) = "?!?" Then ScriveStr("Conexoes", k, v, "System.String") Else SalvaImp("Conexoes", k, v)
-    End Sub
-
     ' The test database's settings as FrmIngresso_Load reads them (password encrypted with its key).
     Private Sub Conexao(Optional nome As String = Nothing, Optional placa As Integer = 0, Optional portaClp As Integer = 502)
         Banco().Close()
@@ -29,13 +25,6 @@ Public Class InicioTests
         c.Close()
         Return String.Join(",", l)
     End Function
-
-    Private Sub Espera(ok As Func(Of Boolean))
-        Dim fim = Now.AddSeconds(5)
-        While Not ok() AndAlso Now < fim
-            Application.DoEvents() : Threading.Thread.Sleep(5)
-        End While
-    End Sub
 
     Private Function Estacao(tag As Integer) As FrmMain
         Conf("ProducaoAuto_" & tag, "1") : Conf("IsPaletizar_" & tag, "0") : Conf("CLPS71200", "0")

@@ -6,17 +6,6 @@ Imports System.Net.Sockets
 Public Class PalletTests
     Private Impressora As New TcpListener(IPAddress.Loopback, 0)
 
-    Private Sub Conf(chave As String, valor As Object)
-        If LeggeStr("Conexoes", chave) = "?!?" Then ScriveStr("Conexoes", chave, valor) Else SalvaImp("Conexoes", chave, valor)
-    End Sub
-
-    Private Function Le(sql As String) As Object
-        Dim c = Banco(), rs As New ADODB.Recordset
-        rs.Open(sql, c, 1, -1)
-        Le = If(rs.EOF, Nothing, rs.Fields(0).Value)
-        rs.Close() : c.Close()
-    End Function
-
     ' Station 40 (pallet printer 40 on the listener, reader 40), then the order op selected in the combo.
     Private Function Abre(op As Long, Optional opcoes As String = "0,0,0,0", Optional portaLeitor As Integer = 0) As FrmMain
         Impressora.Start()
@@ -65,19 +54,19 @@ Public Class PalletTests
     Public Sub PalletCriadoFechaQuandoCheioEImprimeEtiqueta()
         Ordem(400)
         Dim f = Abre(400)
-        Dim pallet = Le("select idPallet from Pallet where Fechado = 0 and IdOrdemProd = 400")
-        Dim rg As String = Le("select RGPallet from Pallet where idPallet = " & pallet)
+        Dim pallet = Valor("select idPallet from Pallet where Fechado = 0 and IdOrdemProd = 400")
+        Dim rg As String = Valor("select RGPallet from Pallet where idPallet = " & pallet)
         Assert.Equal(Format(Now, "yyMMdd"), rg.Substring(0, 6))
         Assert.Equal(12, rg.Length)
         Assert.Equal(rg, f.LblPalletRG.Text)
         Caixas(400, pallet, "4000001", "4000002")
         Chama(f, "CarregaDadosReport")
-        Dim zpl As String = Le("select scriptZPL from Pallet where Fechado = 1 and QtCaixas = 2 and idPallet = " & pallet)
+        Dim zpl As String = Valor("select scriptZPL from Pallet where Fechado = 1 and QtCaixas = 2 and idPallet = " & pallet)
         Assert.Contains(rg.PadLeft(18, "0"c), zpl)
         Assert.Equal(zpl, Impresso())
-        Assert.Equal(2, CInt(Le("select count(*) from Producao where PalletFechado = 1 and IdOrdemProd = 400")))
+        Assert.Equal(2, CInt(Valor("select count(*) from Producao where PalletFechado = 1 and IdOrdemProd = 400")))
         Assert.NotEqual(rg, f.LblPalletRG.Text)
-        Assert.Equal(f.LblPalletRG.Text, Le("select RGPallet from Pallet where Fechado = 0 and IdOrdemProd = 400"))
+        Assert.Equal(f.LblPalletRG.Text, Valor("select RGPallet from Pallet where Fechado = 0 and IdOrdemProd = 400"))
         Fecha(f)
     End Sub
 
@@ -99,8 +88,8 @@ Public Class PalletTests
         Dim f = Abre(410)
         Assert.Equal(2, lista)
         Assert.Equal("P411", f.LblPalletRG.Text)
-        Assert.Equal(410, CInt(Le("select IdOrdemProd from Pallet where RGPallet = 'P411'")))
-        Assert.Equal(412, CInt(Le("select IdOrdemProd from Pallet where RGPallet = 'P412'")))
+        Assert.Equal(410, CInt(Valor("select IdOrdemProd from Pallet where RGPallet = 'P411'")))
+        Assert.Equal(412, CInt(Valor("select IdOrdemProd from Pallet where RGPallet = 'P412'")))
         Fecha(f)
     End Sub
 
@@ -109,20 +98,20 @@ Public Class PalletTests
         Ordem(420)
         Sql("insert into startproducao (IdOrdemProd,statusExecucao) values (420,2)")
         Dim f = Abre(420)
-        Dim pallet = Le("select idPallet from Pallet where Fechado = 0 and IdOrdemProd = 420")
+        Dim pallet = Valor("select idPallet from Pallet where Fechado = 0 and IdOrdemProd = 420")
         Caixas(420, pallet, "4200001", "4200002", "4200003")
         vNivel = 1
         Chama(f, "BtFinOP_Click", Nothing, EventArgs.Empty)
-        Assert.Equal(3, CInt(Le("select QtCaixas from Pallet where Fechado = 1 and idPallet = " & pallet)))
-        Assert.Contains(CStr(Le("select RGPallet from Pallet where idPallet = " & pallet)), Impresso())
-        Assert.Equal(3, CInt(Le("select idStatusOP from OrdemProd where idOrdemProd = 420")))
-        Assert.Null(Le("select * from startproducao where IdOrdemProd = 420"))
+        Assert.Equal(3, CInt(Valor("select QtCaixas from Pallet where Fechado = 1 and idPallet = " & pallet)))
+        Assert.Contains(CStr(Valor("select RGPallet from Pallet where idPallet = " & pallet)), Impresso())
+        Assert.Equal(3, CInt(Valor("select idStatusOP from OrdemProd where idOrdemProd = 420")))
+        Assert.Null(Valor("select * from startproducao where IdOrdemProd = 420"))
         Assert.Equal(0, f.CbOrdemProd.SelectedIndex)
         Fecha(f)
     End Sub
 
     Private Function Rejeito(lido As String) As Object
-        Return Le("select MotivoRejeito from Rejeitadas where CodigoPequeno = '" & lido & "' order by idRejeitadas desc")
+        Return Valor("select MotivoRejeito from Rejeitadas where CodigoPequeno = '" & lido & "' order by idRejeitadas desc")
     End Function
 
     <Fact>
@@ -136,12 +125,12 @@ Public Class PalletTests
         Using c = leitor.AcceptTcpClient()
             c.GetStream.Write(Text.Encoding.ASCII.GetBytes("4300000000000000001" & vbCrLf), 0, 21)
             Dim fim = Now.AddSeconds(5)
-            While Le("select Conferido from Producao where Etiqueta = '4300000000000000001'") = 0 And Now < fim
+            While Valor("select Conferido from Producao where Etiqueta = '4300000000000000001'") = 0 And Now < fim
                 Application.DoEvents()
             End While
         End Using
         leitor.Stop()
-        Assert.Equal(1, CInt(Le("select Conferido from Producao where Etiqueta = '4300000000000000001'")))
+        Assert.Equal(1, CInt(Valor("select Conferido from Producao where Etiqueta = '4300000000000000001'")))
         Assert.Null(Rejeito("4300000000000000001"))
         xSaidas(1) = False
         f.TxtSerialBarcode.Text = "4300000000000000001" & vbCrLf
@@ -187,9 +176,9 @@ Public Class PalletTests
         Caixas(450, 0, "4500000000000000001")
         Dim f = Abre(450)
         Chama(f, "EstornoRG", "4500000000000000001")
-        Assert.Equal(0, CInt(Le("select Conferido from Producao where Etiqueta = '4500000000000000001'")))
+        Assert.Equal(0, CInt(Valor("select Conferido from Producao where Etiqueta = '4500000000000000001'")))
         Assert.Equal("OK", ConfereRG("4500000000000000001"))
-        Assert.Equal("4500000000000000001", Le("select LeituraBarcode from Producao where Etiqueta = '4500000000000000001'"))
+        Assert.Equal("4500000000000000001", Valor("select LeituraBarcode from Producao where Etiqueta = '4500000000000000001'"))
         Fecha(f)
     End Sub
 End Class

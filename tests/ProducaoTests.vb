@@ -6,11 +6,6 @@ Imports System.Net.Sockets
 Public Class ProducaoTests
     Private imp As Impressora
 
-    Private Shared Sub Conf(chave As String, valor As Object)
-        LeggeStr("Conexoes", chave)
-        If Not SalvaImp("Conexoes", chave, valor) Then ScriveStr("Conexoes", chave, valor, "System.String")
-    End Sub
-
     ' Station 7 on line 1, printer 1 = imp, scale 1 on 127.0.0.1:portaBal (none when 0), order 5 of product 1
     ' (1 to 2 kg) with layout 3: a serial and a weight field.
     Private Sub Estacao(trigger As String, Optional portaBal As Integer = 0, Optional tipoBal As String = "Dinamica", Optional controlaPeso As Integer = 0, Optional udp As Integer = 0)
@@ -49,16 +44,6 @@ Public Class ProducaoTests
         imp.Para()
     End Sub
 
-    ' Pumps the form's messages until cond holds, for at most 5 s.
-    Private Shared Function Espera(cond As Func(Of Boolean)) As Boolean
-        Dim fim = Now.AddSeconds(5)
-        While Not cond() AndAlso Now < fim
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        End While
-        Return cond()
-    End Function
-
     ' A network printer: the bytes of every connection are added to Recebido.
     Private Class Impressora
         Public ReadOnly Porta As Integer
@@ -89,15 +74,6 @@ Public Class ProducaoTests
             l.Stop()
         End Sub
     End Class
-
-    Private Shared Function Valor(sql As String) As Object
-        Dim c = Banco()
-        Dim rs As New ADODB.Recordset
-        rs.Open(sql, c, 1, -1)
-        Valor = If(rs.EOF, Nothing, rs.Fields(0).Value)
-        rs.Close()
-        c.Close()
-    End Function
 
     Private Shared Function Escuta() As TcpListener
         Escuta = New TcpListener(IPAddress.Loopback, 0)

@@ -10,10 +10,8 @@ Public Class SaidasTests
     Private Shared ReadOnly PLC As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PLC_127.0.0.1.txt")
 
     Private Shared Sub Conf(ParamArray kv() As String)
-        LeggeStr("Conexoes", "CLPS71200")
         For i = 0 To kv.Length - 1 Step 2
-            Dim t = If(kv(i) = "PastaExportacao" OrElse kv(i) = "XMLPalletInCompleto", "Mecalux", "Conexoes")
-            If Not SalvaImp(t, kv(i), kv(i + 1)) Then ScriveStr(t, kv(i), kv(i + 1), "System.String")
+            BancoDeTeste.Conf(kv(i), kv(i + 1), If(kv(i) = "PastaExportacao" OrElse kv(i) = "XMLPalletInCompleto", "Mecalux", "Conexoes"))
         Next
     End Sub
 
@@ -52,15 +50,6 @@ Public Class SaidasTests
         If f.BtStart.Text = "Stop" Then Chama(f, "BtStart_Click", Nothing, Nothing)
         f.Close()
     End Sub
-
-    Private Shared Function Espera(cond As Func(Of Boolean)) As Boolean
-        Dim fim = Now.AddSeconds(5)
-        Do Until cond() OrElse Now > fim
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-        Return cond()
-    End Function
 
     ' What one connection to the printer brought ("" when none came).
     Private Shared Function Impresso(l As TcpListener) As String
