@@ -305,7 +305,7 @@ Partial Class FrmMain
         Me.TabPage1.Controls.Add(Me.Panel7)
         Me.TabPage1.Name = "TabPage1"
         Me.TabPage1.Text = "Produção"
-        Me.Panel7.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label36, Me.CbOrdemProd, Me.Label47, Me.CbEtiqueta, Me.Label16, Me.CbProduto, Me.BtStart, Me.BtFinOP, Me.Button5, Me.BtLogin, Me.BtPrinter, Me.BtProducaoManual, Me.Button3, Me.Button6, Me.BtCarregaMov, Me.BtProduzir, Me.BotaoProducao, Me.BtProduzirBigBag, Me.LblStart, Me.P1, Me.Label5, Me.LblProd, Me.Label52, Me.LblProdOP, Me.Label53, Me.LblProdPallet, Me.LblPalletRG, Me.LblBalanca, Me.Panel10, Me.LabelLinha, Me.ComboBoxLinha, Me.Panel9})
+        Me.Panel7.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label36, Me.CbOrdemProd, Me.Label47, Me.CbEtiqueta, Me.Label16, Me.CbProduto, Me.BtStart, Me.BtFinOP, Me.Button5, Me.BtLogin, Me.BtPrinter, Me.BtProducaoManual, Me.Button3, Me.Button6, Me.BtCarregaMov, Me.BtProduzir, Me.BotaoProducao, Me.BtProduzirBigBag, Me.LblStart, Me.P1, Me.Label5, Me.LblProd, Me.Label52, Me.LblProdOP, Me.Label53, Me.LblProdPallet, Me.LblPalletRG, Me.LblBalanca, Me.Panel10, Me.LabelLinha, Me.ComboBoxLinha, Me.TxtDisplay, Me.Panel9})
         Me.Panel7.Dock = System.Windows.Forms.DockStyle.Left
         Me.Panel7.Name = "Panel7"
         Me.Panel7.Size = New Size(556, 640)
@@ -475,6 +475,13 @@ Partial Class FrmMain
         Me.ComboBoxLinha.Name = "ComboBoxLinha"
         Me.ComboBoxLinha.Size = New Size(120, 24)
         Me.Panel9.Controls.Add(Me.TxtClock)
+        ' On the first tab, so that it is created at load and its binding to the scale clients is live.
+        Me.TxtDisplay.Location = New Point(190, 602)
+        Me.TxtDisplay.Multiline = True
+        Me.TxtDisplay.Name = "TxtDisplay"
+        Me.clientBindingSource.DataSource = Me.clients
+        Me.TxtDisplay.DataBindings.Add("Text", Me.clientBindingSource, "Text", False, DataSourceUpdateMode.Never)
+        Me.TxtDisplay.Size = New Size(224, 26)
         Me.Panel9.Location = New Point(420, 600)
         Me.Panel9.Name = "Panel9"
         Me.Panel9.Size = New Size(128, 30)
@@ -752,7 +759,7 @@ Partial Class FrmMain
         Me.TabPage2.Controls.Add(Me.Panel2)
         Me.TabPage2.Name = "TabPage2"
         Me.TabPage2.Text = "Comunicação"
-        Me.Panel2.Controls.AddRange(New System.Windows.Forms.Control() {Me.GroupBox5, Me.TxtDisplay, Me.TextBox1, Me.TxtDisplay2, Me.TxtSerialBarcode, Me.GroupBox7, Me.Panel1})
+        Me.Panel2.Controls.AddRange(New System.Windows.Forms.Control() {Me.GroupBox5, Me.TextBox1, Me.TxtDisplay2, Me.TxtSerialBarcode, Me.GroupBox7, Me.Panel1})
         Me.Panel2.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Panel2.Name = "Panel2"
         Me.GroupBox5.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label24, Me.txtIP, Me.Label25, Me.TextBox2, Me.btnConnect, Me.Button21, Me.Label28, Me.TxtDisplay3, Me.Label17, Me.TxtInput3, Me.Button4})
@@ -802,13 +809,6 @@ Partial Class FrmMain
         Me.Button4.Name = "Button4"
         Me.Button4.Size = New Size(100, 32)
         Me.Button4.Text = "Enviar"
-        Me.TxtDisplay.Location = New Point(620, 8)
-        Me.TxtDisplay.Multiline = True
-        Me.TxtDisplay.Name = "TxtDisplay"
-        Me.clientBindingSource.DataSource = GetType(ConnectedClient)
-        Me.TxtDisplay.DataBindings.Add("Text", Me.clientBindingSource, "Text", False, DataSourceUpdateMode.Never)
-        Me.TxtDisplay.ScrollBars = ScrollBars.Vertical
-        Me.TxtDisplay.Size = New Size(300, 90)
         Me.TextBox1.Location = New Point(928, 8)
         Me.TextBox1.Multiline = True
         Me.TextBox1.Name = "TextBox1"

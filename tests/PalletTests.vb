@@ -7,11 +7,12 @@ Public Class PalletTests
     Private Impressora As New TcpListener(IPAddress.Loopback, 0)
 
     ' Station 40 (pallet printer 40 on the listener, reader 40), then the order op selected in the combo.
-    Private Function Abre(op As Long, Optional opcoes As String = "0,0,0,0", Optional portaLeitor As Integer = 0) As FrmMain
+    Private Function Abre(op As Long, Optional opcoes As String = "0,0,0,0", Optional portaLeitor As Integer = 0, Optional sinalizador As String = "") As FrmMain
         Impressora.Start()
         Sql("delete from OpcoesForm where idOpcoesForm = 40", "delete from printers where idPrinter = 40", "delete from Leitores where idLeitor = 40",
             "insert into OpcoesForm (idOpcoesForm,IdLinhaProd,IdPrinterPallet,IdLeitor1,IsConfereRG,SaidaRejeito,TempoRejeito,conferir_peso) values (40,40,40,40," & opcoes & ")",
             "insert into printers (idPrinter,TipoPrinter,IP,Porta) values (40,'Rede','127.0.0.1'," & CType(Impressora.LocalEndpoint, IPEndPoint).Port & ")")
+        If sinalizador <> "" Then Sql("update OpcoesForm set MonitorExterno=1, TempoSinalizador=1000, SaidaSinalizador='" & sinalizador & "' where idOpcoesForm = 40")
         If portaLeitor > 0 Then Sql("insert into Leitores (idLeitor,TipoCom,IP,Porta) values (40,'Rede','127.0.0.1'," & portaLeitor & ")")
         Conf("ProducaoAuto_40", 1) : Conf("CLPS71200", 0) : Conf("IsPaletizar_40", 1)
         Conf("ZPLEtiquetaPallet", "^XA^FD>;999999999999999999^FS^XZ")
@@ -51,9 +52,9 @@ Public Class PalletTests
     End Sub
 
     <Fact>
-    Public Sub PalletCriadoFechaQuandoCheioEImprimeEtiqueta()
+    Public Sub PalletCriadoFechaQuandoCheioEImprimeEtiquetaESinaliza()
         Ordem(400)
-        Dim f = Abre(400)
+        Dim f = Abre(400, sinalizador:="E")
         Dim pallet = Valor("select idPallet from Pallet where Fechado = 0 and IdOrdemProd = 400")
         Dim rg As String = Valor("select RGPallet from Pallet where idPallet = " & pallet)
         Assert.Equal(Format(Now, "yyMMdd"), rg.Substring(0, 6))
@@ -64,6 +65,8 @@ Public Class PalletTests
         Dim zpl As String = Valor("select scriptZPL from Pallet where Fechado = 1 and QtCaixas = 2 and idPallet = " & pallet)
         Assert.Contains(rg.PadLeft(18, "0"c), zpl)
         Assert.Equal(zpl, Impresso())
+        Assert.True(Espera(Function() xSaidas(5)))
+        Assert.True(Espera(Function() Not xSaidas(5)))
         Assert.Equal(2, CInt(Valor("select count(*) from Producao where PalletFechado = 1 and IdOrdemProd = 400")))
         Assert.NotEqual(rg, f.LblPalletRG.Text)
         Assert.Equal(f.LblPalletRG.Text, Valor("select RGPallet from Pallet where Fechado = 0 and IdOrdemProd = 400"))

@@ -194,6 +194,32 @@ Public Class ProducaoTests
     End Sub
 
     <Fact>
+    Public Sub StartRecusadoComAOrdemAbertaPorOutroTerminal()
+        Estacao("Manual")
+        Sql("update OrdemProd set semaforo=9")
+        Dim f = Abre(False)
+        Dim avisos = 0
+        Dim t As New Timer With {.Interval = 50, .Enabled = True}
+        AddHandler t.Tick, Sub()
+                               For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f AndAlso x.Modal).ToList
+                                   avisos += 1
+                                   d.Close()
+                               Next
+                           End Sub
+        Try
+            vNivel = 4 : vUtente = "ana"
+            f.CbOrdemProd.SelectedIndex = 1
+            f.BtStart.PerformClick()
+            Assert.Equal(1, avisos)
+            Assert.Equal("Start", f.BtStart.Text)
+            Assert.Equal(9, CInt(Valor("select semaforo from OrdemProd")))
+        Finally
+            t.Dispose()
+            Fecha(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FilaIniciaEOrdemFinalizadaPara()
         Estacao("Manual")
         Sql("insert into usuarios (usuario,nivel) values ('bia',4)", "insert into startproducao (IdOrdemProd,Usuario,statusExecucao,datahora) values (5,'bia',1,now())")
@@ -243,6 +269,28 @@ Public Class ProducaoTests
         Finally
             Fecha(f)
             ext.Stop()
+        End Try
+    End Sub
+    <Fact>
+    Public Sub BalancaConectadaNoOuvinteProduz()
+        Dim livre = Escuta()
+        Dim p = Porta(livre)
+        livre.Stop()
+        Estacao("Balanca", p)
+        Sql("update balancas set tipoSocket='Cliente'")
+        Dim f = Abre()
+        Try
+            Using c As New TcpClient("127.0.0.1", p)
+                Assert.True(Espera(Function() f.clientBindingSource.Count = 1))
+                ' .NET's BindingSource refreshes TxtDisplay on its current item's PropertyChanged; Mono's does not, so this refreshes it.
+                AddHandler CType(f.clientBindingSource(0), ConnectedClient).PropertyChanged, Sub() f.BeginInvoke(Sub() f.TxtDisplay.DataBindings(0).ReadValue())
+                c.GetStream.Write(Text.Encoding.ASCII.GetBytes("  1500 g" & vbCr), 0, 9)
+                Assert.True(Espera(Function() imp.Etiquetas = 1), imp.Recebido)
+            End Using
+            Assert.Equal(1.5, CDbl(Valor("select PesoBalanca from Producao")))
+            Assert.True(Espera(Function() f.clientBindingSource.Count = 0))
+        Finally
+            Fecha(f)
         End Try
     End Sub
 End Class

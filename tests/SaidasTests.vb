@@ -102,16 +102,18 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J30_BitDB10DoCLPImprimeEDepoisReimprime()
+    Public Sub J30_J48_BitDB10DoCLPImprimePulsaSaidaCEDepoisReimprime()
         IO.File.Delete(PLC)
         Dim p = Impressora()
-        Dim f = Estacao("Entrada CLP", p)
+        Dim f = Estacao("Entrada CLP", p, "IsSinalImpressao_61", "1", "AtrasoSaida03_61", "0", "TempoSaida03_61", "1000")
         Try
             Inicia(f)
             IO.File.WriteAllText(PLC, "DB10.DBX0.0=1")
             Chama(f, "timerS71200_Tick", Nothing, Nothing)
             Chama(f, "timerS71200_Tick", Nothing, Nothing)
             Assert.Equal("^XA^FDL61^FS^XZ", Impresso(p))
+            Assert.True(Espera(Function() xSaidas(3)))
+            Assert.True(Espera(Function() Not xSaidas(3)))
             IO.File.WriteAllText(PLC, "DB10.DBX0.0=0")
             Chama(f, "timerS71200_Tick", Nothing, Nothing)
             IO.File.WriteAllText(PLC, "DB10.DBX0.0=1")
@@ -152,6 +154,80 @@ Public Class SaidasTests
                 End Using
             Loop
         Catch
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J22_SerialIlegivelImprimeErroDeComunicacao()
+        IO.File.Delete(PLC)
+        Dim p = Impressora()
+        Dim f = Estacao("Entrada CLP", p, "ZPLForaPeso", "^XA^FD@forapeso@^FS^XZ")
+        Try
+            Sql("insert into Producao (DataHora,Etiqueta,IdOrdemProd) values (now(),'" & Format(Now, "yyMMdd") & "61ABCDE',61)")
+            Inicia(f)
+            IO.File.WriteAllText(PLC, "DB10.DBX0.0=1")
+            Chama(f, "timerS71200_Tick", Nothing, Nothing)
+            Chama(f, "timerS71200_Tick", Nothing, Nothing)
+            Assert.Equal("^XA^FDERRO DE COMUNICACAO COM SERVIDOR^FS^XZ", Impresso(p))
+            Assert.Equal(1, CInt(Valor("select count(*) from Producao where IdOrdemProd=61")))
+        Finally
+            Fecha(f)
+            p.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J46_LimparFilaZeraOGridEPulsaM203()
+        IO.File.Delete(PLC)
+        Dim f = Estacao("", Nothing)
+        Try
+            f.dgFIFOPeso.Rows.Add("1,25", "1,25")
+            Chama(f, "btnLimparFila_Click", Nothing, Nothing)
+            Assert.Equal(0, f.dgFIFOPeso.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+            Assert.Contains("M20.3=0", Memoria)
+        Finally
+            Fecha(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J49_AplicadorPulsaSaidaDNaDescidaEGuardaOsTempos()
+        Dim f = Estacao("", Nothing, "TipoSaidaAplicador_61", "0", "AtrasoSaida04_61", "0", "TempoSaida04_61", "1000")
+        Try
+            f.BtRejeito.Checked = True
+            f.Ck02.Checked = True
+            f.Ck02.Checked = False
+            Assert.True(Espera(Function() xSaidas(4)))
+            Assert.True(Espera(Function() Not xSaidas(4)))
+            f.NumTempoS4.Value = 700
+            Chama(f, "Button8_Click", Nothing, Nothing)
+            Assert.Equal("700", LeggeStr("Conexoes", "TempoSaida04_61").ToString)
+        Finally
+            Fecha(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub J36_ConsoleDaImpressoraMostraRespostaEEnviaZPL()
+        Dim p = Impressora()
+        Dim f = Estacao("", p)
+        Try
+            f.txtIP.Text = "127.0.0.1"
+            f.TextBox2.Text = CType(p.LocalEndpoint, IPEndPoint).Port.ToString
+            Chama(f, "btnConnect_Click", Nothing, Nothing)
+            Assert.Equal("Desconectar", f.btnConnect.Text)
+            Using c = p.AcceptTcpClient()
+                c.GetStream.Write(Text.Encoding.ASCII.GetBytes("PRONTO"), 0, 6)
+                Assert.True(Espera(Function() f.TxtDisplay3.Text.Contains("PRONTO")), f.TxtDisplay3.Text)
+                f.TxtInput3.Text = "^XA^FDteste^FS^XZ"
+                Chama(f, "Button4_Click", Nothing, Nothing)
+                Assert.Equal("^XA^FDteste^FS^XZ", Impresso(p))
+            End Using
+            Chama(f, "btnConnect_Click", Nothing, Nothing)
+            Assert.Equal("Conectar", f.btnConnect.Text)
+        Finally
+            Fecha(f)
+            p.Stop()
         End Try
     End Sub
 
