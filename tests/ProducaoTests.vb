@@ -110,6 +110,7 @@ Public Class ProducaoTests
             Assert.Equal(zpl, Valor("select CodZPL from producaotempzpl"))
             Assert.Equal(1.25, CDbl(Valor("select Peso from Estoque where Etiqueta='" & serial & "'")))
             Assert.Equal(serial, f.C1F2(1, "dados"))
+            Assert.True(CDbl(f.C1F8(f.C1F8.Rows.Count - 1, 0)) > 0)
             Assert.Equal("1/2", f.LblProdOP.Text)
             Assert.Equal(2, CInt(Valor("select idStatusOP from OrdemProd")))
         Finally
@@ -194,7 +195,7 @@ Public Class ProducaoTests
     End Sub
 
     <Fact>
-    Public Sub StartRecusadoComAOrdemAbertaPorOutroTerminal()
+    Public Sub StartDeOrdemDeOutroTerminalESaidaSemLoginRecusados()
         Estacao("Manual")
         Sql("update OrdemProd set semaforo=9")
         Dim f = Abre(False)
@@ -213,6 +214,10 @@ Public Class ProducaoTests
             Assert.Equal(1, avisos)
             Assert.Equal("Start", f.BtStart.Text)
             Assert.Equal(9, CInt(Valor("select semaforo from OrdemProd")))
+            vNivel = 0
+            f.Close()
+            Assert.Equal(2, avisos)
+            Assert.True(f.Visible)
         Finally
             t.Dispose()
             Fecha(f)
