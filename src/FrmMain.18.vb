@@ -278,15 +278,12 @@ Partial Public Class FrmMain
     ''' that printed it first; nothing is sent when none is stored.
     ''' </summary>
     Private Sub ReimprimeEtiqueta(ByVal eptChave As Object, ByVal eptPallet As Boolean)
-        Dim cmd As New ADODB.Command
-        Dim rs As ADODB.Recordset
         Dim xZPL As String = ""
-        cmd.ActiveConnection = ConectarDB()
-        cmd.CommandText = IIf(eptPallet, "select scriptZPL from Pallet where idPallet = ?",
-            "select z.CodZPL from producaotempzpl z inner join Producao p on p.idProducao = z.idproducao where p.Etiqueta = ?")
-        rs = cmd.Execute(, New Object() {eptChave})
+        Dim con As ADODB.Connection = ConectarDB()
+        Dim rs As ADODB.Recordset = Consulta(con, IIf(eptPallet, "select scriptZPL from Pallet where idPallet = ?",
+            "select z.CodZPL from producaotempzpl z inner join Producao p on p.idProducao = z.idproducao where p.Etiqueta = ?"), eptChave)
         If Not rs.EOF Then xZPL = IIf(IsDBNull(rs.Fields(0).Value), "", rs.Fields(0).Value)
-        cmd.ActiveConnection.Close()
+        con.Close()
         If xZPL = "" Then Exit Sub
         ' Stored as binary digits when IsConverteZPL=1, decoded as CarregaCodZPL does.
         If vIsConvertZPL = 1 Then xZPL = String.Concat(Conversor.BinaryToArray(xZPL).Select(Function(b) ChrW(b)))

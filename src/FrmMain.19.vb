@@ -429,16 +429,14 @@ Partial Public Class FrmMain
     End If
   End Sub
   Private Sub LoginUsuario(ByVal xUser As String)
-    Dim cmd As New ADODB.Command
-    cmd.ActiveConnection = ConectarDB()
-    cmd.CommandText = "select nivel from usuarios where usuario = ?"
-    Dim rst As ADODB.Recordset = cmd.Execute(, New Object() {xUser})
+    Dim con As ADODB.Connection = ConectarDB()
+    Dim rst As ADODB.Recordset = Consulta(con, "select nivel from usuarios where usuario = ?", xUser)
     If rst.EOF Then
       MsgBox("Usuario nao cadastrado", MsgBoxStyle.Critical)
     Else
       EntraUsuario(xUser, rst)
     End If
-    cmd.ActiveConnection.Close()
+    con.Close()
   End Sub
   ''' <summary>
   ''' Login asks for the user; Logout returns to the "Sistema" user at level 0 that FrmMain_Load sets.

@@ -87,7 +87,7 @@ Module ModuloSupervisorio
     End Function
 
     'Executa o SQL com os valores como parametros (?)
-    Private Function Consulta(con As ADODB.Connection, sql As String, ParamArray valores() As Object) As ADODB.Recordset
+    Public Function Consulta(con As ADODB.Connection, sql As String, ParamArray valores() As Object) As ADODB.Recordset
         Dim cmd As New ADODB.Command
         cmd.ActiveConnection = con
         cmd.CommandText = sql
