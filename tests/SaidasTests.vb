@@ -45,6 +45,14 @@ Public Class SaidasTests
         Assert.Equal("Stop", f.BtStart.Text)
     End Sub
 
+    ' Starts the line, then raises the print sensor bit DB10.DBX0.0 that the station's S7 timer reads.
+    Private Shared Sub IniciaESensor(f As FrmMain)
+        Inicia(f)
+        IO.File.WriteAllText(PLC, "DB10.DBX0.0=1")
+        Chama(f, "timerS71200_Tick", Nothing, Nothing)
+        Chama(f, "timerS71200_Tick", Nothing, Nothing)
+    End Sub
+
     Private Shared Sub Fecha(f As FrmMain)
         vNivel = 5
         If f.BtStart.Text = "Stop" Then Chama(f, "BtStart_Click", Nothing, Nothing)
@@ -107,10 +115,7 @@ Public Class SaidasTests
         Dim p = Impressora()
         Dim f = Estacao("Entrada CLP", p, "IsSinalImpressao_61", "1", "AtrasoSaida03_61", "0", "TempoSaida03_61", "1000")
         Try
-            Inicia(f)
-            IO.File.WriteAllText(PLC, "DB10.DBX0.0=1")
-            Chama(f, "timerS71200_Tick", Nothing, Nothing)
-            Chama(f, "timerS71200_Tick", Nothing, Nothing)
+            IniciaESensor(f)
             Assert.Equal("^XA^FDL61^FS^XZ", Impresso(p))
             Assert.True(Espera(Function() xSaidas(3)))
             Assert.True(Espera(Function() Not xSaidas(3)))
@@ -119,9 +124,7 @@ Public Class SaidasTests
             IO.File.WriteAllText(PLC, "DB10.DBX0.0=1")
             Chama(f, "timerS71200_Tick", Nothing, Nothing)
             Assert.Equal("^XA^FDL61^FS^XZ", Impresso(p))
-            Dim c = Banco()
-            Assert.Equal(1, CInt(c.Execute("select count(*) from Producao where IdOrdemProd=61").Fields(0).Value))
-            c.Close()
+            Assert.Equal(1, CInt(Valor("select count(*) from Producao where IdOrdemProd=61")))
         Finally
             Fecha(f)
             p.Stop()
@@ -164,10 +167,7 @@ Public Class SaidasTests
         Dim f = Estacao("Entrada CLP", p, "ZPLForaPeso", "^XA^FD@forapeso@^FS^XZ")
         Try
             Sql("insert into Producao (DataHora,Etiqueta,IdOrdemProd) values (now(),'" & Format(Now, "yyMMdd") & "61ABCDE',61)")
-            Inicia(f)
-            IO.File.WriteAllText(PLC, "DB10.DBX0.0=1")
-            Chama(f, "timerS71200_Tick", Nothing, Nothing)
-            Chama(f, "timerS71200_Tick", Nothing, Nothing)
+            IniciaESensor(f)
             Assert.Equal("^XA^FDERRO DE COMUNICACAO COM SERVIDOR^FS^XZ", Impresso(p))
             Assert.Equal(1, CInt(Valor("select count(*) from Producao where IdOrdemProd=61")))
         Finally
