@@ -317,7 +317,6 @@ Partial Public Class FrmMain
                                 xLoteFifo = CarregaDados(xSerial, 0, CbEtiqueta.Text, 1, 1, xIdOrdemProdSel, C1Peso.Value, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
                             End If
 
-                            C1Peso.Value = 0
                             TxtSerialBag.Text = ""
                             TextBox3.Text = ""
                         Else
@@ -327,7 +326,6 @@ Partial Public Class FrmMain
                                 xLoteFifo = CarregaDados(xSerial, 0, CbEtiqueta.Text, 1, 1, xIdOrdemProdSel, C1Peso.Value / 1000, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
                             End If
 
-                            C1Peso.Value = 0
                         End If
                     Else
                         xUltimoRGImpresso = xSerial

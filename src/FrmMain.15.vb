@@ -562,19 +562,22 @@ Partial Public Class FrmMain
         Dim serverResponse As Byte()
 
         While (clientSocket2.Connected = True)
+            Try
+                serverStream2 = clientSocket2.GetStream()
 
-            serverStream2 = clientSocket2.GetStream()
+                serverResponse = New Byte(clientSocket2.ReceiveBufferSize) {}
+                serverStream2.Read(serverResponse, 0, CInt(clientSocket2.ReceiveBufferSize))
 
-            serverResponse = New Byte(clientSocket2.ReceiveBufferSize) {}
-            serverStream2.Read(serverResponse, 0, CInt(clientSocket2.ReceiveBufferSize))
+                GetDispData2(serverResponse)
 
-            GetDispData2(serverResponse)
+                readData2 = DispData2
+                DispData2 = ""
 
-            readData2 = DispData2
-            DispData2 = ""
-
-            ShowText2()
-
+                ShowText2()
+            Catch ex As Exception
+                ' As in RunClient: any read error (the socket closed with the station) ends the loop.
+                Exit While
+            End Try
         End While
 
     End Sub

@@ -68,6 +68,12 @@ Partial Public Class FrmMain
     Private Sub TextBox3_TextChanged(sender As Object, e As EventArgs) Handles TextBox3.TextChanged
         If TextBox3.Lines.Count > OPT_OCRD Then
         End If
+        ' Each frame ends its line, so the last complete reading is the line before the empty last
+        ' one. Num1 is the bag scale's divisor, e.g. 25300 / 1000 = 25.3 kg, the unit that
+        ' Producao1 compares with the product's limits.
+        If TextBox3.Lines.Count > 1 Then
+            C1Peso.Value = Val(TextBox3.Lines(TextBox3.Lines.Count - 2)) / Convert.ToDouble(Num1.Value)
+        End If
     End Sub
 
     Private Sub C1F2_Click(sender As Object, e As EventArgs) Handles C1F2.Click

@@ -448,6 +448,8 @@ Partial Public Class FrmMain
       LblUser.Text = vUtente
       BtLogin.Text = "Login"
       BtLogin.Image = My.Resources.lock
+      GroupBox1.Enabled = False
+      GroupBox2.Enabled = False
     Else
       LoginUsuario(InputBox("Usuario"))
     End If

@@ -134,7 +134,7 @@ Partial Public Class FrmMain
 
                         If DadosCoil(0) = CBool("True") Then
                             Sensor1Aacionado = True
-                            chkSensorLinha1.Checked = True
+                            Me.Invoke(Sub() chkSensorLinha1.Checked = True)
                             If LinhaSelecionnada = "Linha 1" Then
                                 ' A new Producao1 thread starts only when the previous one has
                                 ' ended, so a sensor that stays on over several passes starts no
@@ -149,19 +149,19 @@ Partial Public Class FrmMain
                                 ' The reset pulse on coil 1 is held for about 300 ms, and the
                                 ' whole read loop waits meanwhile.
                                 EMB.WriteSingleCoil(1, True)
-                                chkResetLinha1.Checked = True
+                                Me.Invoke(Sub() chkResetLinha1.Checked = True)
                                 Thread.Sleep(300)
                                 EMB.WriteSingleCoil(1, False)
-                                chkResetLinha1.Checked = False
+                                Me.Invoke(Sub() chkResetLinha1.Checked = False)
                             End If
                         Else
                             Sensor1Aacionado = False
-                            chkSensorLinha1.Checked = False
+                            Me.Invoke(Sub() chkSensorLinha1.Checked = False)
                         End If
 
                         If DadosCoil(2) = CBool("True") Then
                             Sensor2Aacionado = True
-                            chkSensorLinha2.Checked = True
+                            Me.Invoke(Sub() chkSensorLinha2.Checked = True)
                             If LinhaSelecionnada = "Linha 2" Then
                                 If t2.IsAlive() = False Then
 
@@ -170,26 +170,26 @@ Partial Public Class FrmMain
                                     t2.Start()
                                 End If
                                 EMB.WriteSingleCoil(3, True)
-                                chkResetLinha2.Checked = True
+                                Me.Invoke(Sub() chkResetLinha2.Checked = True)
                                 Thread.Sleep(300)
                                 EMB.WriteSingleCoil(3, False)
-                                chkResetLinha2.Checked = False
+                                Me.Invoke(Sub() chkResetLinha2.Checked = False)
                             End If
                         Else
                             Sensor2Aacionado = False
-                            chkSensorLinha2.Checked = False
+                            Me.Invoke(Sub() chkSensorLinha2.Checked = False)
 
                         End If
 
                         StatusCLp = "Conectado"
-                        chkCLPConectado.BackColor = Color.Green
+                        Me.Invoke(Sub() chkCLPConectado.BackColor = Color.Green)
                         ' The connection is closed after every read cycle, so each pass connects
                         ' again before reading.
                         EMB.Disconnect()
 
                     Else
                         StatusCLp = "Desconectado"
-                        chkCLPConectado.BackColor = Color.Red
+                        Me.Invoke(Sub() chkCLPConectado.BackColor = Color.Red)
                     End If
                 End If
             Catch ex As Exception
@@ -197,11 +197,11 @@ Partial Public Class FrmMain
                 ' yellow. The loop then keeps retrying.
                 If ex.Message = "connection timed out" Then
                     StatusCLp = "Falha conexão CLP."
-                    chkCLPConectado.BackColor = Color.Yellow
+                    Me.Invoke(Sub() chkCLPConectado.BackColor = Color.Yellow)
                 End If
                 serv.Logging(Serv.LogNivel.ERRO, "Erro ao comunicar por ModBus " & ex.StackTrace, "")
                 StatusCLp = "Desconectado"
-                chkCLPConectado.BackColor = Color.Red
+                Me.Invoke(Sub() chkCLPConectado.BackColor = Color.Red)
             End Try
         Loop
 

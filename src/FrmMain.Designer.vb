@@ -575,6 +575,7 @@ Partial Class FrmMain
         Me.GroupBox1.Location = New Point(8, 8)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New Size(420, 260)
+        Me.GroupBox1.Enabled = False
         Me.GroupBox1.Text = "Entradas"
         Me.Ck01.AutoSize = True
         Me.Ck01.Checked = True
@@ -665,6 +666,7 @@ Partial Class FrmMain
         Me.GroupBox2.Location = New Point(440, 8)
         Me.GroupBox2.Name = "GroupBox2"
         Me.GroupBox2.Size = New Size(420, 160)
+        Me.GroupBox2.Enabled = False
         Me.GroupBox2.Text = "Saídas"
         Me.Bt1.Location = New Point(12, 22)
         Me.Bt1.Name = "Bt1"

@@ -373,7 +373,7 @@ Partial Public Class FrmMain
     Public qtdCaracteresFixos As Integer
 
 
-    Public strOutrosCampos As String
+    Public strOutrosCampos As String = ""
     Public cntIdentificaPesoNoCodigo As Integer
 
     Public vPosicaoPesoNoCodigo As Integer

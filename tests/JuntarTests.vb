@@ -7,6 +7,7 @@ Public Class JuntarTests
     Public Sub LoginAbreOsGruposELogoutVoltaAoSistema()
         Sql("delete from usuarios", "insert into usuarios (usuario, nivel) values ('chefe', 4), ('op', 1)")
         Using f As New FrmMain
+            Assert.False(f.GroupBox1.Enabled Or f.GroupBox2.Enabled)
             Chama(f, "LoginUsuario", "op")
             Assert.Equal(1, vNivel)
             Assert.False(f.GroupBox1.Enabled)
@@ -19,6 +20,7 @@ Public Class JuntarTests
             Assert.Equal("Sistema", vUtente)
             Assert.Equal(0, vNivel)
             Assert.Equal("Login", f.BtLogin.Text)
+            Assert.False(f.GroupBox1.Enabled Or f.GroupBox2.Enabled)
         End Using
     End Sub
 

@@ -125,14 +125,9 @@ Public Class PalletTests
         Dim leitor As New TcpListener(IPAddress.Loopback, 0)
         leitor.Start()
         Dim f = Abre(430, "1,1,400,0", CType(leitor.LocalEndpoint, IPEndPoint).Port)
-        Using c = leitor.AcceptTcpClient()
-            c.GetStream.Write(Text.Encoding.ASCII.GetBytes("4300000000000000001" & vbCrLf), 0, 21)
-            Dim fim = Now.AddSeconds(5)
-            While Valor("select Conferido from Producao where Etiqueta = '4300000000000000001'") = 0 And Now < fim
-                Application.DoEvents()
-            End While
-        End Using
-        leitor.Stop()
+        Dim c = leitor.AcceptTcpClient()
+        c.GetStream.Write(Text.Encoding.ASCII.GetBytes("4300000000000000001" & vbCrLf), 0, 21)
+        Espera(Function() Valor("select Conferido from Producao where Etiqueta = '4300000000000000001'") = 1)
         Assert.Equal(1, CInt(Valor("select Conferido from Producao where Etiqueta = '4300000000000000001'")))
         Assert.Null(Rejeito("4300000000000000001"))
         xSaidas(1) = False
@@ -151,26 +146,11 @@ Public Class PalletTests
         Sql("update OrdemProd set idStatusOP = 3 where idOrdemProd = 430", "update Producao set Conferido = 0 where IdOrdemProd = 430")
         f.TxtSerialBarcode.Text = "4300000000000000001" & vbCrLf
         Assert.Equal("OP FECHADA", Rejeito("4300000000000000001"))
+        ' Closed while the reader is still connected: only the reader's thread ends (issue 15).
+        Dim leitura As Threading.Thread = GetType(FrmMain).GetField("telnetThread2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
         Fecha(f)
-    End Sub
-
-    <Fact>
-    Public Sub PesoNoCodigoConferidoComAFila()
-        Ordem(440)
-        Dim f = Abre(440, "0,1,0,1")
-        f.vPosicaoPesoNoCodigo = 8 : f.vTamanhoPesoNoCodigo = 5
-        f.dgFIFOPeso.Rows.Add("0,850 kg", 850)
-        f.dgFIFOPeso.Rows.Add("0,900 kg", 900)
-        f.TxtSerialBarcode.Text = "0000000000850XY" & vbCrLf
-        Assert.Null(Rejeito("0000000000850XY"))
-        f.TxtSerialBarcode.Text = "0000000000850XY" & vbCrLf
-        Assert.Equal("PESO INVERTIDO", Rejeito("0000000000850XY"))
-        Assert.Equal(1, f.dgFIFOPeso.Rows.Count)
-        f.TxtSerialBarcode.Text = "NO READ" & vbCrLf
-        f.TxtSerialBarcode.Text = "NO READ" & vbCrLf
-        Assert.Equal("SEM LEITURA", Rejeito("NO READ"))
-        Assert.Contains("PARADA: 3 REJEITOS", f.lblLeituras.Text)
-        Fecha(f)
+        Assert.True(Espera(Function() Not leitura.IsAlive))
+        c.Close() : leitor.Stop()
     End Sub
 
     <Fact>

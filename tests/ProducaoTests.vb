@@ -75,6 +75,44 @@ Public Class ProducaoTests
         End Sub
     End Class
 
+    ' A Modbus TCP PLC: coil reads answer Coils, coil writes are kept in Escritas ("1=1 1=0 ").
+    Private Class ClpModbus
+        Public Coils As Byte
+        Public Escritas As String = ""
+        Public ReadOnly l As New TcpListener(IPAddress.Loopback, 0)
+        Sub New()
+            l.Start()
+            Dim t As New Threading.Thread(Sub()
+                                              Try
+                                                  While True
+                                                      Dim c = l.AcceptTcpClient()
+                                                      Dim a As New Threading.Thread(Sub() Atende(c)) With {.IsBackground = True}
+                                                      a.Start()
+                                                  End While
+                                              Catch
+                                              End Try
+                                          End Sub) With {.IsBackground = True}
+            t.Start()
+        End Sub
+        Private Sub Atende(c As TcpClient)
+            Try
+                Using s = c.GetStream(), r As New IO.BinaryReader(s)
+                    Dim h = r.ReadBytes(7), p = r.ReadBytes(5)
+                    While p.Length = 5
+                        If p(0) = 5 Then
+                            Escritas &= p(2) & "=" & If(p(3) = &HFF, 1, 0) & " "
+                            s.Write(h.Concat(p).ToArray, 0, 12)
+                        Else
+                            s.Write(h.Take(4).Concat(New Byte() {0, 4, h(6), 1, 1, Coils}).ToArray, 0, 10)
+                        End If
+                        h = r.ReadBytes(7) : p = r.ReadBytes(5)
+                    End While
+                End Using
+            Catch
+            End Try
+        End Sub
+    End Class
+
     Private Shared Function Escuta() As TcpListener
         Escuta = New TcpListener(IPAddress.Loopback, 0)
         Escuta.Start()
@@ -296,6 +334,99 @@ Public Class ProducaoTests
             Assert.True(Espera(Function() f.clientBindingSource.Count = 0))
         Finally
             Fecha(f)
+        End Try
+    End Sub
+
+    ' Issues 14 and 16: from the station's first label on, the weight in the barcode is queued and checked when the reader reads it back.
+    <Fact>
+    Public Sub PesoNoCodigoDeBarrasVaiParaAFilaEConfereALeitura()
+        Dim bal = Escuta()
+        Estacao("Balanca", Porta(bal))
+        Sql("update OpcoesForm set conferir_peso=1, SaidaRejeito=1", "update etiquetas set CodZPL='^XA^BCN^FD@peso@^FS^XZ'", "update OrdemProd set QtPrevista=5")
+        Dim f = Abre()
+        Try
+            Using s = bal.AcceptSocket()
+                For Each g In {"2500", "1250", "2500"}
+                    Envia(s, "  " & g & " g" & vbCrLf)
+                    Assert.True(Espera(Function() imp.Recebido.EndsWith("^FD0" & g & "^FS^XZ")), imp.Recebido)
+                Next
+            End Using
+            Assert.Equal("^XA^BCN^FD02500^FS^XZ^XA^BCN^FD01250^FS^XZ^XA^BCN^FD02500^FS^XZ", imp.Recebido)
+            Assert.Equal(imp.Recebido, Valor("select group_concat(CodZPL order by idproducao separator '') from producaotempzpl"))
+            Assert.Equal({2500.0, 1250.0, 2500.0}, f.dgFIFOPeso.Rows.Cast(Of DataGridViewRow).Take(3).Select(Function(r) CDbl(r.Cells("peso").Value)))
+            For Each lido In {"02500", "01250"}
+                f.TxtSerialBarcode.Text = lido & vbCrLf
+                Assert.Equal("APROVADO - Esp: " & lido & " | Lido: " & lido, f.LblError.Text)
+            Next
+            ' An accept's PLC thread clears the reject count; the count below starts after it.
+            CType(GetType(FrmMain).GetField("ThreadFIFONaoRejeitar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), Threading.Thread).Join()
+            f.TxtSerialBarcode.Text = "01250" & vbCrLf
+            Assert.Equal("REJEITO - Esp: 02500 | Lido: 01250", f.LblError.Text)
+            Assert.Equal("PESO INVERTIDO", Valor("select MotivoRejeito from Rejeitadas where CodigoPequeno = '01250'"))
+            f.TxtSerialBarcode.Text = "NO READ" & vbCrLf
+            f.TxtSerialBarcode.Text = "NO READ" & vbCrLf
+            Assert.Contains("PARADA: 3 REJEITOS", f.lblLeituras.Text)
+        Finally
+            Fecha(f)
+            bal.Stop()
+        End Try
+    End Sub
+
+    ' Issue 18: the bag scale's last frame divided by DivisorBag is the bag's weight in kg, checked against the product.
+    <Fact>
+    Public Sub BalancaBigBagPesaPeloDivisor()
+        Estacao("Entrada", 9, "Big-Bag", 1)
+        Sql("update OpcoesForm set DivisorBag=1000, TempoBigBag=100", "update Produtos set PesoTolMin=20, PesoTolMax=30")
+        Dim f = Abre()
+        Try
+            For Each q In {"025300", "015000"}
+                Dim n = imp.Etiquetas + 1
+                f.TxtSerialBag.Text = Chr(2) & q & Chr(3)
+                f.Ck06.Checked = False
+                f.Ck06.Checked = True
+                Assert.True(Espera(Function() imp.Etiquetas = n AndAlso Not f.TimerBigBag.Enabled), imp.Recebido)
+            Next
+            Assert.Equal(25.3, CDbl(Valor("select PesoBalanca from Producao")))
+            Assert.EndsWith("^XA^FDPeso abaixo: " & Format(15, "N2") & "^FS^XZ", imp.Recebido)
+        Finally
+            Fecha(f)
+        End Try
+    End Sub
+
+    ' Issue 17: the Modbus line sensors (coil 0 for Linha 1, coil 2 for Linha 2) print and pulse their reset coil, after a unit has been made.
+    <Fact>
+    Public Sub SensoresModbusDasLinhasImprimemEPulsamOReset()
+        Dim clp As New ClpModbus
+        Estacao("Manual")
+        Sql("update OrdemProd set QtPrevista=10")
+        Conf("CLPS71200", 0) : Conf("IpCLP", "127.0.0.1") : Conf("PortaCLP", Porta(clp.l)) : Conf("isSyradex", 1)
+        xEntradas(1) = True
+        Dim f = Abre(False)
+        Try
+            f.TabControl1.SelectedTab = f.TabPage3
+            f.Ck03.Checked = True
+            For linha = 0 To 1
+                f.ComboBoxLinha.SelectedIndex = linha
+                vNivel = 4
+                f.CbOrdemProd.SelectedIndex = 1
+                Chama(f, "BtStart_Click", Nothing, Nothing)
+                For n = 1 To 2
+                    Dim pulsos = clp.Escritas
+                    clp.Coils = CByte(1 << (2 * linha))
+                    Assert.True(Espera(Function() clp.Escritas <> pulsos))
+                    clp.Coils = 0
+                    Assert.True(Espera(Function() clp.Escritas.EndsWith("=0 ")))
+                Next
+                Dim etiquetas = 2 * linha + 2
+                Assert.True(Espera(Function() imp.Etiquetas = etiquetas), imp.Recebido)
+                Chama(f, "BtStart_Click", Nothing, Nothing)
+            Next
+            Assert.Equal("1=1 1=0 1=1 1=0 3=1 3=0 3=1 3=0 ", clp.Escritas)
+            Assert.Equal(4, CInt(Valor("select count(*) from Producao")))
+        Finally
+            f.TabControl1.SelectedIndex = 0
+            Fecha(f)
+            clp.l.Stop()
         End Try
     End Sub
 End Class
