@@ -46,6 +46,11 @@ Public Module BancoDeTeste
         Return alvo.GetType.GetMethod(nome, f).Invoke(alvo, args)
     End Function
 
+    ''' <summary>Reads a field of the program's own code that is not public (a form's thread, say).</summary>
+    Public Function Campo(alvo As Object, nome As String) As Object
+        Return alvo.GetType.GetField(nome, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(alvo)
+    End Function
+
     ''' <summary>Sets a key of Configuracao.xml as the program reads it, adding it when missing.</summary>
     Public Sub Conf(chave As String, valor As Object, Optional tabela As String = "Conexoes")
         LeggeStr(tabela, chave)

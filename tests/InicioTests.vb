@@ -139,9 +139,8 @@ Public Class InicioTests
         Chama(f, "FrmIngresso_Load", Nothing, EventArgs.Empty)
         Espera(Function() f.TxtOut.Text <> "" AndAlso f.TxtIn.Text <> "" AndAlso Not xEntradas(2))
         f.Timer1.Enabled = False
-        Dim campo = Function(n As String) f.GetType.GetField(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
-        Dim leitor As Threading.Thread = campo("telnetThread")
-        campo("clientSocket").Close()
+        Dim leitor As Threading.Thread = Campo(f, "telnetThread")
+        Campo(f, "clientSocket").Close()
         Espera(Function() Not leitor.IsAlive)
         clp.Stop() : t.Join(2000) : f.Dispose()
         xSaidas(1) = False : xSaidas(9) = False

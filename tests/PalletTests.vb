@@ -147,7 +147,7 @@ Public Class PalletTests
         f.TxtSerialBarcode.Text = "4300000000000000001" & vbCrLf
         Assert.Equal("OP FECHADA", Rejeito("4300000000000000001"))
         ' Closed while the reader is still connected: only the reader's thread ends (issue 15).
-        Dim leitura As Threading.Thread = GetType(FrmMain).GetField("telnetThread2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+        Dim leitura As Threading.Thread = Campo(f, "telnetThread2")
         Fecha(f)
         Assert.True(Espera(Function() Not leitura.IsAlive))
         c.Close() : leitor.Stop()

@@ -75,44 +75,6 @@ Public Class ProducaoTests
         End Sub
     End Class
 
-    ' A Modbus TCP PLC: coil reads answer Coils, coil writes are kept in Escritas ("1=1 1=0 ").
-    Private Class ClpModbus
-        Public Coils As Byte
-        Public Escritas As String = ""
-        Public ReadOnly l As New TcpListener(IPAddress.Loopback, 0)
-        Sub New()
-            l.Start()
-            Dim t As New Threading.Thread(Sub()
-                                              Try
-                                                  While True
-                                                      Dim c = l.AcceptTcpClient()
-                                                      Dim a As New Threading.Thread(Sub() Atende(c)) With {.IsBackground = True}
-                                                      a.Start()
-                                                  End While
-                                              Catch
-                                              End Try
-                                          End Sub) With {.IsBackground = True}
-            t.Start()
-        End Sub
-        Private Sub Atende(c As TcpClient)
-            Try
-                Using s = c.GetStream(), r As New IO.BinaryReader(s)
-                    Dim h = r.ReadBytes(7), p = r.ReadBytes(5)
-                    While p.Length = 5
-                        If p(0) = 5 Then
-                            Escritas &= p(2) & "=" & If(p(3) = &HFF, 1, 0) & " "
-                            s.Write(h.Concat(p).ToArray, 0, 12)
-                        Else
-                            s.Write(h.Take(4).Concat(New Byte() {0, 4, h(6), 1, 1, Coils}).ToArray, 0, 10)
-                        End If
-                        h = r.ReadBytes(7) : p = r.ReadBytes(5)
-                    End While
-                End Using
-            Catch
-            End Try
-        End Sub
-    End Class
-
     Private Shared Function Escuta() As TcpListener
         Escuta = New TcpListener(IPAddress.Loopback, 0)
         Escuta.Start()
@@ -359,7 +321,7 @@ Public Class ProducaoTests
                 Assert.Equal("APROVADO - Esp: " & lido & " | Lido: " & lido, f.LblError.Text)
             Next
             ' An accept's PLC thread clears the reject count; the count below starts after it.
-            CType(GetType(FrmMain).GetField("ThreadFIFONaoRejeitar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), Threading.Thread).Join()
+            CType(Campo(f, "ThreadFIFONaoRejeitar"), Threading.Thread).Join()
             f.TxtSerialBarcode.Text = "01250" & vbCrLf
             Assert.Equal("REJEITO - Esp: 02500 | Lido: 01250", f.LblError.Text)
             Assert.Equal("PESO INVERTIDO", Valor("select MotivoRejeito from Rejeitadas where CodigoPequeno = '01250'"))
@@ -393,40 +355,4 @@ Public Class ProducaoTests
         End Try
     End Sub
 
-    ' Issue 17: the Modbus line sensors (coil 0 for Linha 1, coil 2 for Linha 2) print and pulse their reset coil, after a unit has been made.
-    <Fact>
-    Public Sub SensoresModbusDasLinhasImprimemEPulsamOReset()
-        Dim clp As New ClpModbus
-        Estacao("Manual")
-        Sql("update OrdemProd set QtPrevista=10")
-        Conf("CLPS71200", 0) : Conf("IpCLP", "127.0.0.1") : Conf("PortaCLP", Porta(clp.l)) : Conf("isSyradex", 1)
-        xEntradas(1) = True
-        Dim f = Abre(False)
-        Try
-            f.TabControl1.SelectedTab = f.TabPage3
-            f.Ck03.Checked = True
-            For linha = 0 To 1
-                f.ComboBoxLinha.SelectedIndex = linha
-                vNivel = 4
-                f.CbOrdemProd.SelectedIndex = 1
-                Chama(f, "BtStart_Click", Nothing, Nothing)
-                For n = 1 To 2
-                    Dim pulsos = clp.Escritas
-                    clp.Coils = CByte(1 << (2 * linha))
-                    Assert.True(Espera(Function() clp.Escritas <> pulsos))
-                    clp.Coils = 0
-                    Assert.True(Espera(Function() clp.Escritas.EndsWith("=0 ")))
-                Next
-                Dim etiquetas = 2 * linha + 2
-                Assert.True(Espera(Function() imp.Etiquetas = etiquetas), imp.Recebido)
-                Chama(f, "BtStart_Click", Nothing, Nothing)
-            Next
-            Assert.Equal("1=1 1=0 1=1 1=0 3=1 3=0 3=1 3=0 ", clp.Escritas)
-            Assert.Equal(4, CInt(Valor("select count(*) from Producao")))
-        Finally
-            f.TabControl1.SelectedIndex = 0
-            Fecha(f)
-            clp.l.Stop()
-        End Try
-    End Sub
 End Class

@@ -135,27 +135,36 @@ Public Class SaidasTests
     Private coils(3) As Boolean
     Private escritas As New Concurrent.ConcurrentQueue(Of String)
 
+    ' Each connection has its own thread: Stop aborts the station's Modbus loop, which can leave one open.
     Private Sub PeerModbus(l As TcpListener)
         Try
             Do
-                Using c = l.AcceptTcpClient(), s = c.GetStream()
-                    Dim q(11) As Byte
-                    While s.Read(q, 0, 12) = 12
-                        Dim a = q(8) * 256 + q(9)
-                        If q(7) = 5 Then
-                            coils(a) = q(10) = &HFF
-                            escritas.Enqueue(a & "=" & coils(a))
-                            s.Write(q, 0, 12)
-                        Else
-                            Dim b = 0
-                            For i = 0 To q(11) - 1
-                                If coils(a + i) Then b = b Or 1 << i
-                            Next
-                            s.Write({q(0), q(1), 0, 0, 0, 4, q(6), 1, 1, CByte(b)}, 0, 10)
-                        End If
-                    End While
-                End Using
+                Dim c = l.AcceptTcpClient()
+                Threading.ThreadPool.QueueUserWorkItem(Sub() AtendeModbus(c))
             Loop
+        Catch
+        End Try
+    End Sub
+
+    Private Sub AtendeModbus(c As TcpClient)
+        Try
+            Using s = c.GetStream()
+                Dim q(11) As Byte
+                While s.Read(q, 0, 12) = 12
+                    Dim a = q(8) * 256 + q(9)
+                    If q(7) = 5 Then
+                        coils(a) = q(10) = &HFF
+                        escritas.Enqueue(a & "=" & coils(a))
+                        s.Write(q, 0, 12)
+                    Else
+                        Dim b = 0
+                        For i = 0 To q(11) - 1
+                            If coils(a + i) Then b = b Or 1 << i
+                        Next
+                        s.Write({q(0), q(1), 0, 0, 0, 4, q(6), 1, 1, CByte(b)}, 0, 10)
+                    End If
+                End While
+            End Using
         Catch
         End Try
     End Sub
@@ -232,7 +241,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J31_SensorDaLinha1NoModbusImprimeEPulsaReset()
+    Public Sub J31_SensoresDasLinhasNoModbusImprimemEPulsamReset()
         Dim p = Impressora()
         Dim m As New TcpListener(IPAddress.Loopback, 0)
         m.Start()
@@ -240,12 +249,23 @@ Public Class SaidasTests
         t.Start()
         Dim f = Estacao("Manual", p, "CLPS71200", "0", "PortaCLP", CType(m.LocalEndpoint, IPEndPoint).Port.ToString)
         Try
-            Inicia(f)
-            coils(0) = True
-            Assert.True(Espera(Function() escritas.Contains("1=True")))
-            coils(0) = False
-            Assert.Equal("^XA^FDL61^FS^XZ", Impresso(p))
-            Assert.True(Espera(Function() escritas.Contains("1=False")))
+            ' Issue 17: the Entradas/Saídas tab shown, and input 3 while stopped turns the cross-thread checks on.
+            f.TabControl1.SelectedTab = f.TabPage3
+            f.Ck03.Checked = True
+            For linha = 0 To 1
+                f.ComboBoxLinha.SelectedIndex = linha
+                Inicia(f)
+                For n = 1 To 2
+                    Dim pulsos = escritas.Count + 2
+                    coils(2 * linha) = True
+                    Assert.True(Espera(Function() escritas.Count > pulsos - 2))
+                    coils(2 * linha) = False
+                    Assert.Equal("^XA^FDL61^FS^XZ", Impresso(p))
+                    Assert.True(Espera(Function() escritas.Count = pulsos))
+                Next
+                Chama(f, "BtStart_Click", Nothing, Nothing)
+            Next
+            Assert.Equal("1=True 1=False 1=True 1=False 3=True 3=False 3=True 3=False", String.Join(" ", escritas))
         Finally
             Fecha(f)
             m.Stop()
@@ -348,7 +368,7 @@ Public Class SaidasTests
         vIsConvertZPL = 1
         Using f As New FrmMain
             Chama(f, "CarregaCodZPL", 62L)
-            Assert.Equal(zpl, f.GetType.GetField("xyCodigoZPL", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f).ToString)
+            Assert.Equal(zpl, Campo(f, "xyCodigoZPL").ToString)
         End Using
         vIsConvertZPL = 0
     End Sub
