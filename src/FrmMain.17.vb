@@ -97,8 +97,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub BackProducao_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackProducao.RunWorkerCompleted
-
-
+        Producao1()
     End Sub
 
     Private Sub Ck04_CheckedChanged(sender As Object, e As EventArgs) Handles Ck04.CheckedChanged

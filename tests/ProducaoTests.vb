@@ -334,23 +334,55 @@ Public Class ProducaoTests
         End Try
     End Sub
 
-    ' Issue 18: the bag scale's last frame divided by DivisorBag is the bag's weight in kg, checked against the product.
+    ' Issue 18: the bag scale's last frame divided by DivisorBag is the bag's weight in kg; input 6 records it.
     <Fact>
     Public Sub BalancaBigBagPesaPeloDivisor()
         Estacao("Entrada", 9, "Big-Bag", 1)
         Sql("update OpcoesForm set DivisorBag=1000, TempoBigBag=100", "update Produtos set PesoTolMin=20, PesoTolMax=30")
         Dim f = Abre()
         Try
-            For Each q In {"025300", "015000"}
+            f.TxtSerialBag.Text = Chr(2) & "025300" & Chr(3)
+            f.Ck06.Checked = True
+            Assert.True(Espera(Function() imp.Etiquetas = 1 AndAlso Not f.TimerBigBag.Enabled), imp.Recebido)
+            Assert.Equal(25.3, CDbl(Valor("select PesoBalanca from Producao")))
+        Finally
+            Fecha(f)
+        End Try
+    End Sub
+
+    ' Issue 23: BtProduzir records the bag in C1Peso, one unit a click, checked against the product; stopped, it only warns.
+    <Fact>
+    Public Sub BotaoProduzirRegistraOBag()
+        Estacao("Entrada", 9, "Big-Bag", 1)
+        Sql("update OpcoesForm set DivisorBag=1000", "update Produtos set PesoTolMin=20, PesoTolMax=30")
+        Dim f = Abre(False)
+        Dim avisos = 0
+        Dim t As New Timer With {.Interval = 50, .Enabled = True}
+        AddHandler t.Tick, Sub()
+                               For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f AndAlso x.Modal).ToList
+                                   avisos += 1
+                                   d.Close()
+                               Next
+                           End Sub
+        Try
+            f.TxtSerialBag.Text = Chr(2) & "015000" & Chr(3)
+            f.BtProduzir.PerformClick()
+            Assert.Equal(1, avisos)
+            vNivel = 4 : vUtente = "ana"
+            f.CbOrdemProd.SelectedIndex = 1
+            f.BtStart.PerformClick()
+            For Each q In {"025300", "027800", "015000"}
                 Dim n = imp.Etiquetas + 1
                 f.TxtSerialBag.Text = Chr(2) & q & Chr(3)
-                f.Ck06.Checked = False
-                f.Ck06.Checked = True
-                Assert.True(Espera(Function() imp.Etiquetas = n AndAlso Not f.TimerBigBag.Enabled), imp.Recebido)
+                f.BtProduzir.PerformClick()
+                Assert.True(Espera(Function() imp.Etiquetas = n), imp.Recebido)
             Next
-            Assert.Equal(25.3, CDbl(Valor("select PesoBalanca from Producao")))
+            Assert.Equal({25.3, 27.8}, {CDbl(Valor("select min(PesoBalanca) from Producao")), CDbl(Valor("select max(PesoBalanca) from Producao"))})
+            Assert.Equal(2L, CLng(Valor("select count(*) from Producao")))
             Assert.EndsWith("^XA^FDPeso abaixo: " & Format(15, "N2") & "^FS^XZ", imp.Recebido)
+            Assert.Equal(1, avisos)
         Finally
+            t.Dispose()
             Fecha(f)
         End Try
     End Sub
