@@ -194,19 +194,26 @@ Public Class ProducaoTests
         End Try
     End Sub
 
+    Private avisos As Integer
+
+    ' Plays the operator at each message box over f: closes it and counts it in avisos.
+    Private Function FechaAvisos(f As FrmMain) As Timer
+        avisos = 0
+        FechaAvisos = New Timer With {.Interval = 50, .Enabled = True}
+        AddHandler FechaAvisos.Tick, Sub()
+                                         For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f AndAlso x.Modal).ToList
+                                             avisos += 1
+                                             d.Close()
+                                         Next
+                                     End Sub
+    End Function
+
     <Fact>
     Public Sub StartDeOrdemDeOutroTerminalESaidaSemLoginRecusados()
         Estacao("Manual")
         Sql("update OrdemProd set semaforo=9")
         Dim f = Abre(False)
-        Dim avisos = 0
-        Dim t As New Timer With {.Interval = 50, .Enabled = True}
-        AddHandler t.Tick, Sub()
-                               For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f AndAlso x.Modal).ToList
-                                   avisos += 1
-                                   d.Close()
-                               Next
-                           End Sub
+        Dim t = FechaAvisos(f)
         Try
             vNivel = 4 : vUtente = "ana"
             f.CbOrdemProd.SelectedIndex = 1
@@ -356,14 +363,7 @@ Public Class ProducaoTests
         Estacao("Entrada", 9, "Big-Bag", 1)
         Sql("update OpcoesForm set DivisorBag=1000", "update Produtos set PesoTolMin=20, PesoTolMax=30")
         Dim f = Abre(False)
-        Dim avisos = 0
-        Dim t As New Timer With {.Interval = 50, .Enabled = True}
-        AddHandler t.Tick, Sub()
-                               For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot f AndAlso x.Modal).ToList
-                                   avisos += 1
-                                   d.Close()
-                               Next
-                           End Sub
+        Dim t = FechaAvisos(f)
         Try
             f.TxtSerialBag.Text = Chr(2) & "015000" & Chr(3)
             f.BtProduzir.PerformClick()
