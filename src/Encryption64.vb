@@ -34,7 +34,7 @@ Public Class Encryption64
             cs.FlushFinalBlock()
             Return Convert.ToBase64String(ms.ToArray)
         Catch ex As Exception
-            Return ex.Message
+            Return "?!?"
         End Try
     End Function
 

@@ -21,11 +21,13 @@ Public Class FrmIngresso
     Dim xTipoOut As Integer
 
     ''' <summary>
-    ''' A new TcpClient is created on each call, so Button1 can reconnect. Connect blocks the UI
-    ''' thread, and a failure only shows its message in the status bar.
+    ''' A new TcpClient is created on each call, so Button1 can reconnect: the old one is closed
+    ''' first, which ends its reader thread. Connect blocks the UI thread, and a failure only shows
+    ''' its message in the status bar.
     ''' </summary>
     Private Sub ConectarCLP()
         Try
+            clientSocket.Close()
             clientSocket = New System.Net.Sockets.TcpClient()
             clientSocket.Connect(vIpCLP, vPortaCLP)
             serverStream = clientSocket.GetStream()
@@ -38,8 +40,10 @@ Public Class FrmIngresso
     End Sub
 
     ''' <summary>
-    ''' Runs on its own thread until the socket drops. Any exception, including the one raised when
-    ''' FormClosing closes the socket, ends the loop silently.
+    ''' Runs on its own thread until the socket drops or the controller closes it (a read of no
+    ''' bytes). Any exception, including the one raised when FormClosing closes the socket, ends the
+    ''' loop silently. One read can hold several replies (a write echo and a read reply); each is
+    ''' parsed in turn, its length taken from byte 5 of its header.
     ''' </summary>
     Private Sub RunClient()
         Try
@@ -49,11 +53,16 @@ Public Class FrmIngresso
                 serverStream = clientSocket.GetStream()
                 ' New Byte(n) {} allocates n + 1 elements. Bytes that are not received stay 0.
                 inStream = New Byte(clientSocket.ReceiveBufferSize) {}
-                serverStream.Read(inStream, 0, CInt(clientSocket.ReceiveBufferSize))
+                Dim lidos As Integer = serverStream.Read(inStream, 0, CInt(clientSocket.ReceiveBufferSize))
+                If lidos = 0 Then Exit Do
 
-                xDadosPhoenix = GetPhoenix(inStream)
+                Dim inicio As Integer = 0
+                Do While inicio < lidos
+                    xDadosPhoenix = GetPhoenix(inStream.Skip(inicio).ToArray)
 
-                ShowText()
+                    ShowText()
+                    inicio += 6 + inStream(inicio + 5)
+                Loop
             Loop
         Catch ex As Exception
         End Try
@@ -165,11 +174,15 @@ Public Class FrmIngresso
             '[3] = endereco inicial, msb
             '[4] = quantidade de elementos, lsb
             '[5] = quantidade de elementos, msb
-            buffer = Me.WriteMultipleRegister(CUShort(8), CByte(1), CUShort(vAddressSaidaCLP), eptData)
-            serverStream.Write(buffer, 0, buffer.Length)
+            Try
+                buffer = Me.WriteMultipleRegister(CUShort(8), CByte(1), CUShort(vAddressSaidaCLP), eptData)
+                serverStream.Write(buffer, 0, buffer.Length)
 
-            buffer = Me.CreateReadHeader(CUShort(4), CByte(1), CUShort(vAddressEntradaCLP), CUShort(1), 4)
-            serverStream.Write(buffer, 0, buffer.Length)
+                buffer = Me.CreateReadHeader(CUShort(4), CByte(1), CUShort(vAddressEntradaCLP), CUShort(1), 4)
+                serverStream.Write(buffer, 0, buffer.Length)
+            Catch ex As IO.IOException
+                ' The controller has dropped the link: Connected is now False, so the next tick reports it.
+            End Try
         Else
             ' The timer is stopped before the message box so the 1 ms ticks do not keep calling
             ' this while the box is open.
@@ -435,6 +448,7 @@ Public Class FrmIngresso
                     conDB.Close()
                     conDB = Nothing
                 Catch ex As Exception
+                    conDB.Close()
                     MsgBox("Erro>>> " & ex.Message)
                     i = i + 1
                     If i >= 5 Then

@@ -19,12 +19,12 @@ Module ModuloAcentosZPL
         CodZPLcomAcento = CodZPLcomAcento.Replace("É", "\90")
         CodZPLcomAcento = CodZPLcomAcento.Replace("Ê", "\D2")
         CodZPLcomAcento = CodZPLcomAcento.Replace("ì", "\8D")
-        CodZPLcomAcento = CodZPLcomAcento.Replace("í", "\8D")
+        CodZPLcomAcento = CodZPLcomAcento.Replace("í", "\A1")
         CodZPLcomAcento = CodZPLcomAcento.Replace("ò", "\95")
         CodZPLcomAcento = CodZPLcomAcento.Replace("ó", "\A2")  'OK
         CodZPLcomAcento = CodZPLcomAcento.Replace("õ", "\E4")
         CodZPLcomAcento = CodZPLcomAcento.Replace("ô", "\93")    'OK
-        CodZPLcomAcento = CodZPLcomAcento.Replace("Ó", "\E3")
+        CodZPLcomAcento = CodZPLcomAcento.Replace("Ó", "\E0")
         CodZPLcomAcento = CodZPLcomAcento.Replace("Õ", "\E5")
         CodZPLcomAcento = CodZPLcomAcento.Replace("Ô", "\E2")
         CodZPLcomAcento = CodZPLcomAcento.Replace("ù", "\97")

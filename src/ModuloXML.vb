@@ -108,6 +108,7 @@ Module ModuloXML
 
         ' Realiza o desenho da imagem de origem de acordo com os parâmetros dimensionados de altura e largura
         objGraphics.DrawImage(objImageOriginal, 0, 0, objBitmap.Width, objBitmap.Height)
+        objGraphics.Dispose()
 
         ' Descarta a variável do objeto bitmap da memória (DISPOSE)
         objImageOriginal.Dispose()
@@ -159,7 +160,7 @@ Module ModuloXML
             Height = maxHeight
 
             ' Calcula a largura em relação a altura
-            Width = CInt(Height * percent)
+            Width = CInt(Height / percent)
         Else
 
             ' Se a largura for maior que 100
@@ -169,7 +170,7 @@ Module ModuloXML
                 Width = maxWidth
 
                 ' Calcula a altura em relação a largura
-                Height = CInt(Width / percent)
+                Height = CInt(Width * percent)
             End If
         End If
 
@@ -185,6 +186,7 @@ Module ModuloXML
 
         ' Realiza o desenho da imagem de origem de acordo com os parâmetros dimensionados de altura e largura
         objGraphics.DrawImage(objImageOriginal, 0, 0, objBitmap.Width, objBitmap.Height)
+        objGraphics.Dispose()
 
         ' Descarta a variável do objeto bitmap da memória (DISPOSE)
         objImageOriginal.Dispose()

@@ -47,7 +47,7 @@ Public Class Serv
     'Verifica se existe uma pasta caso não exista cria a pasta
     Private Sub PastaCriar(local As String)
         If Not Directory.Exists(LocalPasta) Then
-            Directory.CreateDirectory(local)
+            Directory.CreateDirectory(LocalPasta)
         End If
     End Sub
 
@@ -167,7 +167,7 @@ Public Class Serv
 
         'minusculo
         NovoZPL = NovoZPL.Replace("ì", "_8d") 'ì
-        NovoZPL = NovoZPL.Replace("í", "_8d")   'í
+        NovoZPL = NovoZPL.Replace("í", "_a1")   'í
 
         'minusculo
         NovoZPL = NovoZPL.Replace("ò", "_95") 'ò 
@@ -175,7 +175,7 @@ Public Class Serv
         NovoZPL = NovoZPL.Replace("õ", "_e4")   'õ 
         NovoZPL = NovoZPL.Replace("ô", "_93")   'ô 
         'maisculo
-        NovoZPL = NovoZPL.Replace("Ó", "_e3")   'Ó
+        NovoZPL = NovoZPL.Replace("Ó", "_e0")   'Ó
         NovoZPL = NovoZPL.Replace("Õ", "_e5")   'Õ
         NovoZPL = NovoZPL.Replace("Ô", "_e2")   'Ô
 
@@ -193,7 +193,7 @@ Public Class Serv
         NovoZPL = NovoZPL.Replace("Ç", "_80")   'Ç
 
         'extras
-        NovoZPL = NovoZPL.Replace("°", "_a7")   '°
+        NovoZPL = NovoZPL.Replace("°", "_f8")   '°
 
 
         Return NovoZPL
@@ -285,7 +285,7 @@ Public Class Serv
 #Region "Trater Valores decimais"
 
     Public Function TrataDecimal(Valor As String, QuantidadeCasas As Integer)
-        FormatNumber(Valor.Replace(".", ","), QuantidadeCasas)
+        Valor = FormatNumber(Valor.Replace(".", ","), QuantidadeCasas)
         Return Valor
     End Function
 

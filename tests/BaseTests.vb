@@ -6,7 +6,7 @@ Public Class BaseTests
     <Fact>
     Public Sub AcentosViramEscapesZPL()
         vISCarlValentin = 0
-        Assert.Equal("^FD\80\C6o \82 a\\b^FS", AlteraZPLAcentos("^FDÇão é a\\b^FS"))
+        Assert.Equal("^FD\80\C6o \82 a\\b \A1 \E0^FS", AlteraZPLAcentos("^FDÇão é a\\b í Ó^FS"))
         vISCarlValentin = 1
         Assert.Equal("^FD\80\C6o a\b^FS", AlteraZPLAcentos("^FDÇão a\\b^FS"))
         vISCarlValentin = 0
@@ -47,6 +47,21 @@ Public Class BaseTests
         Assert.Equal("", s.TratamentoXML(x, "B", False))
         Assert.Equal("d''agua", DoubleApice("d'agua"))
         Assert.Equal("", DoubleApice(DBNull.Value))
+        Assert.Equal("_80_c6o _a1 _e0 _f8", s.AlteraZPLAcentos("Ção í Ó °"))
+        Assert.Equal("12,50", s.TrataDecimal("12.5", 2))
+    End Sub
+
+    ' ResizeImageH bounds a wide image by its height and a tall one by its width, keeping the proportions.
+    <Fact>
+    Public Sub ResizeImageHMantemAProporcao()
+        For Each caso In {({1000, 500, 2000, 250}, "500x250"), ({500, 1000, 250, 2000}, "250x500")}
+            Using b As New Bitmap(caso.Item1(0), caso.Item1(1)), ms As New IO.MemoryStream
+                b.Save(ms, Imaging.ImageFormat.Png)
+                ms.Position = 0
+                Dim r = ResizeImageH(ms, caso.Item1(2), caso.Item1(3))
+                Assert.Equal(caso.Item2, r.Width & "x" & r.Height)
+            End Using
+        Next
     End Sub
 
     <Fact>

@@ -8,6 +8,7 @@ Public Class ConfiguracaoTests
         Assert.NotEqual("segredo", cifrada)
         Assert.Equal("segredo", c.Decrypt(cifrada, "<ENCRYPTION_KEY>"))
         Assert.Equal("?!?", c.Decrypt(cifrada, "outrachave"))
+        Assert.Equal("?!?", c.Encrypt("segredo", "curta"))
     End Sub
 
     <Fact>

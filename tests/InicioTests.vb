@@ -105,18 +105,24 @@ Public Class InicioTests
         Fecha(abertas(0)) : f.Dispose()
     End Sub
 
-    ' Modbus TCP peer: FC16 writes are kept and echoed; FC4 reads answer 05 00 at register 8000, 00 03 elsewhere.
+    Private clpPar As TcpClient
+
+    ' Modbus TCP peer: FC16 writes are kept and their echo goes out in one send with the next read's reply;
+    ' FC4 reads answer 05 00 at register 8000, 00 03 elsewhere.
     Private Sub PlcModbus(l As TcpListener, escritas As Concurrent.ConcurrentQueue(Of Byte()))
         Try
-            Using c = l.AcceptTcpClient(), s = c.GetStream(), r As New IO.BinaryReader(s)
+            clpPar = l.AcceptTcpClient()
+            Using c = clpPar, s = c.GetStream(), r As New IO.BinaryReader(s)
+                Dim eco As Byte() = {}
                 Do
                     Dim h = r.ReadBytes(6), p = r.ReadBytes(h(5))
                     If p(1) = 16 Then
                         escritas.Enqueue(p)
-                        s.Write(h.Take(4).Concat(New Byte() {0, 6}).Concat(p.Take(6)).ToArray, 0, 12)
+                        eco = h.Take(4).Concat(New Byte() {0, 6}).Concat(p.Take(6)).ToArray
                     Else
                         Dim v = If(p(2) * 256 + p(3) = 8000, New Byte() {5, 0}, New Byte() {0, 3})
-                        s.Write(h.Take(4).Concat(New Byte() {0, 5, p(0), 4, 2}).Concat(v).ToArray, 0, 11)
+                        Dim resposta = eco.Concat(h.Take(4)).Concat(New Byte() {0, 5, p(0), 4, 2}).Concat(v).ToArray
+                        s.Write(resposta, 0, resposta.Length) : eco = {}
                     End If
                 Loop
             End Using
@@ -125,6 +131,7 @@ Public Class InicioTests
     End Sub
 
     ' J6: Modbus TCP registers; the peer answers register 8000 (inputs) and 9000 (outputs) and takes the FC16 writes.
+    ' When the controller closes the connection, the reader thread ends and the next poll says "CLP Desconectado".
     <Fact>
     Public Sub ClpModbusEncheTxtInTxtOutEEntradas()
         Dim clp As New TcpListener(IPAddress.Loopback, 0)
@@ -138,10 +145,14 @@ Public Class InicioTests
         Dim alca = f.Handle
         Chama(f, "FrmIngresso_Load", Nothing, EventArgs.Empty)
         Espera(Function() f.TxtOut.Text <> "" AndAlso f.TxtIn.Text <> "" AndAlso Not xEntradas(2))
-        f.Timer1.Enabled = False
         Dim leitor As Threading.Thread = Campo(f, "telnetThread")
-        Campo(f, "clientSocket").Close()
-        Espera(Function() Not leitor.IsAlive)
+        Dim vigia As New Timer With {.Interval = 50}
+        AddHandler vigia.Tick, Sub() Usuario(Nothing, Nothing)
+        vigia.Start()
+        clpPar.Close()
+        Assert.True(Espera(Function() Not leitor.IsAlive AndAlso Not f.Timer1.Enabled))
+        vigia.Dispose()
+        Assert.Equal(1, msgs)
         clp.Stop() : t.Join(2000) : f.Dispose()
         xSaidas(1) = False : xSaidas(9) = False
         Assert.Equal("1010000000000000", f.TxtIn.Text)
