@@ -55,8 +55,7 @@ Partial Public Class FrmMain
                 telnetThread3 = Nothing
             End If
 
-            response3.xOk = True
-            response3.xErro = ""
+            If response3.xErro = "" Then response3.xOk = True
             EnviaZebra = response3
         Catch ex As Exception
             response3.xErro = ex.Message
@@ -95,6 +94,7 @@ Partial Public Class FrmMain
 
             Catch ex As Exception
                 MessageBox.Show("Client application closing" & vbCrLf & ex.Message)
+                Exit Sub
             End Try
             btnConnect.Text = "Desconectar"
         Else
@@ -118,17 +118,18 @@ Partial Public Class FrmMain
     Private Sub RunClient3()
         Try
 
-            ' The loop ends when the socket drops. A failed Read or a thread abort lands in the
-            ' empty Catch.
+            ' The loop ends when the socket drops or the device closes it (Read returns 0). A failed
+            ' Read or a thread abort lands in the empty Catch.
             While (clientSocket3.Connected)
 
                 serverStream3 = clientSocket3.GetStream()
 
-                ' VB array bounds are inclusive, so this holds ReceiveBufferSize + 1 bytes. The
-                ' count returned by Read is not used. Unfilled bytes stay zero and are skipped by
-                ' the parser.
+                ' VB array bounds are inclusive, so this holds ReceiveBufferSize + 1 bytes. It is
+                ' cut to the count returned by Read.
                 Dim RecData As Byte() = New [Byte](clientSocket3.ReceiveBufferSize) {}
-                serverStream3.Read(RecData, 0, CInt(clientSocket3.ReceiveBufferSize))
+                Dim lidos As Integer = serverStream3.Read(RecData, 0, CInt(clientSocket3.ReceiveBufferSize))
+                If lidos = 0 Then Exit While
+                ReDim Preserve RecData(lidos - 1)
 
                 ' Receive & Parse Telnet Command
                 GetDispData3(RecData)
@@ -166,9 +167,9 @@ Partial Public Class FrmMain
         Dim b As Byte
         For i = 0 To size
             b = RecvData3(i)
-            ' The buffer is zero-filled and larger than most reads, so NUL bytes (mostly the
-            ' unread tail) are dropped before parsing.
-            If b = 0 Then Continue For
+            ' NUL bytes are dropped from the display text only; after DO, WILL and the like, 0 is
+            ' the binary option.
+            If b = 0 And State = 0 Then Continue For
             Select Case State
                 Case 0
                     If b = CMD_IAC Then
@@ -189,6 +190,8 @@ Partial Public Class FrmMain
                             State = 5
                         Case CMD_SB
                             State = 6
+                        Case Else
+                            State = 0
                     End Select
                 Case 3
                     Select Case RecvData3(i)

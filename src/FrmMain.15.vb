@@ -566,7 +566,10 @@ Partial Public Class FrmMain
                 serverStream2 = clientSocket2.GetStream()
 
                 serverResponse = New Byte(clientSocket2.ReceiveBufferSize) {}
-                serverStream2.Read(serverResponse, 0, CInt(clientSocket2.ReceiveBufferSize))
+                ' Read returns 0 once the reader closes the connection, which ends the loop.
+                Dim lidos As Integer = serverStream2.Read(serverResponse, 0, CInt(clientSocket2.ReceiveBufferSize))
+                If lidos = 0 Then Exit While
+                ReDim Preserve serverResponse(lidos - 1)
 
                 GetDispData2(serverResponse)
 

@@ -48,9 +48,9 @@ Partial Public Class FrmMain
         For nLoop = 0 To nTmpSend
             RecvDataCode = RecvData2(nLoop)
 
-            ' Zero bytes are dropped before the state machine runs, so they never reach the
-            ' display buffer or any option branch.
-            If RecvDataCode = 0 Then
+            ' Zero bytes are dropped from the display text only; after DO, WILL and the like, 0
+            ' is the binary option.
+            If RecvDataCode = 0 And RecvCode = 0 Then
                 Continue For
             End If
 
@@ -77,6 +77,8 @@ Partial Public Class FrmMain
                             RecvCode = 5
                         Case CMD_SB
                             RecvCode = 6
+                        Case Else
+                            RecvCode = 0
                     End Select
                 ' Reply to DO: agree (WILL) for the listed options and refuse (WONT) any other.
                 ' For NAWS the window-size subnegotiation is sent straight away.

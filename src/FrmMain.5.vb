@@ -39,11 +39,13 @@ Partial Public Class FrmMain
             Try
                 serverStream = clientSocket.GetStream()
 
-                ' A new zero-filled buffer is made each pass. Bytes that Read does not fill stay
-                ' zero, and GetDispData skips zero bytes.
+                ' A new buffer is made each pass and cut to the bytes Read returned. Read returns 0
+                ' once the scale closes the connection, which ends the loop.
                 Dim inStream(clientSocket.ReceiveBufferSize) As Byte
 
-                serverStream.Read(inStream, 0, clientSocket.ReceiveBufferSize)
+                Dim lidos As Integer = serverStream.Read(inStream, 0, clientSocket.ReceiveBufferSize)
+                If lidos = 0 Then Exit While
+                ReDim Preserve inStream(lidos - 1)
 
                 GetDispData(inStream)
 
@@ -87,8 +89,9 @@ Partial Public Class FrmMain
         For i = 0 To DispLen
             RecvByte = RecvData(i)
 
-            ' if we get a null byte for some reason, dont try to decode it.
-            If RecvByte = 0 Then
+            ' A null byte is dropped from the text only: after DO, WILL and the like it is option 0
+            ' (binary).
+            If RecvByte = 0 And fstate = 0 Then
                 Continue For
             End If
 

@@ -103,6 +103,8 @@ Public Class ProducaoTests
                 Envia(s, "  1250 g" & vbCrLf)
                 Assert.True(Espera(Function() imp.Etiquetas = 2), imp.Recebido)
             End Using
+            ' Issue 29: the scale closing its connection ends the reader thread.
+            Assert.True(Espera(Function() Not CType(Campo(f, "telnetThread"), Threading.Thread).IsAlive))
             Dim serial As String = Valor("select Etiqueta from Producao where IdOrdemProd=5 and PesoBalanca=1.25 and idTerminal=7")
             Assert.Equal(Format(Now, "yyMMdd") & "0100001", serial)
             Dim zpl = "^XA^FD" & serial & "^FS^FD01250^FS^XZ"
@@ -338,6 +340,29 @@ Public Class ProducaoTests
         Finally
             Fecha(f)
             bal.Stop()
+        End Try
+    End Sub
+
+    ' Issue 29: the IP reader answers a no-op and DO BINARY, keeps the text around them, and its thread ends when the reader closes.
+    <Fact>
+    Public Sub LeitorIPRespondeTelnetEParaQuandoFecha()
+        Dim l = Escuta()
+        Estacao("Manual")
+        Sql("delete from Leitores", "insert into Leitores (idLeitor,TipoCom,IP,Porta) values (1,'Rede','127.0.0.1'," & Porta(l) & ")", "update OpcoesForm set IdLeitor1=1")
+        Dim f = Abre(False)
+        Try
+            Dim t = CType(Campo(f, "telnetThread2"), Threading.Thread), r(2) As Byte
+            Using s = l.AcceptSocket()
+                s.ReceiveTimeout = 5000
+                s.Send({255, 241, 65, 66, 255, 253, 0, 67})
+                Assert.Equal(3, s.Receive(r))
+                Assert.Equal({255, 251, 0}, r)
+                Assert.True(Espera(Function() f.TxtDisplay2.Text = "ABC"), f.TxtDisplay2.Text)
+            End Using
+            Assert.True(Espera(Function() Not t.IsAlive))
+        Finally
+            Fecha(f)
+            l.Stop()
         End Try
     End Sub
 

@@ -240,6 +240,25 @@ Public Class SaidasTests
         End Try
     End Sub
 
+    ' Issue 29: the printer closing the console's connection ends its reader thread.
+    <Fact>
+    Public Sub J36_ConsoleDaImpressoraParaQuandoElaFecha()
+        Dim p = Impressora()
+        Dim f = Estacao("", p)
+        Try
+            f.txtIP.Text = "127.0.0.1"
+            f.TextBox2.Text = CType(p.LocalEndpoint, IPEndPoint).Port.ToString
+            Chama(f, "btnConnect_Click", Nothing, Nothing)
+            Dim t = CType(Campo(f, "telnetThread3"), Threading.Thread)
+            p.AcceptTcpClient().Close()
+            Assert.True(Espera(Function() Not t.IsAlive))
+            Chama(f, "btnConnect_Click", Nothing, Nothing)
+        Finally
+            Fecha(f)
+            p.Stop()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub J31_SensoresDasLinhasNoModbusImprimemEPulsamReset()
         Dim p = Impressora()
