@@ -302,6 +302,7 @@ Partial Public Class FrmMain
     xUdp.Connect(xIp, xPorta)
     bytSend = System.Text.Encoding.ASCII.GetBytes(eptDados & vbCr)
     Dim xret As Integer = xUdp.Send(bytSend, bytSend.Length)
+    xUdp.Close()
   End Sub
 #End Region
   Private Sub BackEnviaBalanca_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackEnviaBalanca.DoWork

@@ -193,15 +193,17 @@ Partial Public Class FrmMain
                     End If
                 End If
             Catch ex As Exception
-                ' Every error ends as "Desconectado" in red, even a timeout that was first marked
-                ' yellow. The loop then keeps retrying.
+                ' A timeout shows in yellow, every other error as "Desconectado" in red. The loop
+                ' then keeps retrying.
                 If ex.Message = "connection timed out" Then
                     StatusCLp = "Falha conexão CLP."
                     Me.Invoke(Sub() chkCLPConectado.BackColor = Color.Yellow)
                 End If
                 serv.Logging(Serv.LogNivel.ERRO, "Erro ao comunicar por ModBus " & ex.StackTrace, "")
-                StatusCLp = "Desconectado"
-                Me.Invoke(Sub() chkCLPConectado.BackColor = Color.Red)
+                If ex.Message <> "connection timed out" Then
+                    StatusCLp = "Desconectado"
+                    Me.Invoke(Sub() chkCLPConectado.BackColor = Color.Red)
+                End If
             End Try
         Loop
 
@@ -276,10 +278,10 @@ Partial Public Class FrmMain
         Dim servico As New Serv
         Try
             ' Reject pulse: the bit is set, held for TempoPulsoCLP ms, then cleared.
-            PLCEscrita.WriteAsync("M20.1", True)
+            PLCEscrita.WriteAsync("M20.1", True).GetAwaiter().GetResult()
             servico.Logging(Serv.LogNivel.DEBUG, "Enviado para bit FIFORejeitar (M22.1) = True", "")
             Thread.Sleep(TempoPulsoCLP)
-            PLCEscrita.WriteAsync("M20.1", False)
+            PLCEscrita.WriteAsync("M20.1", False).GetAwaiter().GetResult()
             servico.Logging(Serv.LogNivel.DEBUG, "Enviado para bit FIFORejeitar (M22.1) = False ", "")
         Catch ex As Exception
             MsgBox("Erro no envio da mensagem de Fifo para Rejeitar: " & vbCrLf & ex.Message & vbCrLf & ex.StackTrace)
@@ -292,10 +294,10 @@ Partial Public Class FrmMain
         ' An accept resets the reject counter before the pulse is sent.
         cntRejeitos = 0
         Try
-            PLCEscrita.WriteAsync("M20.2", True)
+            PLCEscrita.WriteAsync("M20.2", True).GetAwaiter().GetResult()
             servico.Logging(Serv.LogNivel.DEBUG, "Enviado para bit FIFONaoRejeitar (M22.2) = True", "")
             Thread.Sleep(TempoPulsoCLP)
-            PLCEscrita.WriteAsync("M20.2", False)
+            PLCEscrita.WriteAsync("M20.2", False).GetAwaiter().GetResult()
             servico.Logging(Serv.LogNivel.DEBUG, "Enviado para bit FIFONaoRejeitar (M22.2) = False ", "")
         Catch ex As Exception
             MsgBox("Erro no envio da mensagem de Fifo para Não Rejeitar: " & vbCrLf & ex.Message & vbCrLf & ex.StackTrace)
@@ -394,15 +396,14 @@ Partial Public Class FrmMain
 
     Private Sub FrmMain_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Dim servico As New Serv
-        ' The read connection is closed only when the write connection was still open.
+        ' Each connection is closed when it is still open.
         If isCLPS71200 = 1 Then
             If PLCEscrita.IsConnected = True Then
                 PLCEscrita.Close()
-                If PLCLeitura.IsConnected = True Then PLCLeitura.Close()
                 LblError.Text = "S71200 Desconectado"
                 servico.Logging(Serv.LogNivel.DEBUG, "SOFTWARE FECHADO: CLP SIEMENS S71200 desconectado", "")
             End If
-
+            If PLCLeitura.IsConnected = True Then PLCLeitura.Close()
         End If
     End Sub
 

@@ -56,7 +56,8 @@ Partial Public Class FrmMain
                     Me.clientBindingSource.Add(client)
 
                     client.Task = ProcessClientAsync(client, tokenSource.Token)
-                    Me.clientTasks.Add(client.Task)
+                    ' A client that closed at once has already run its Finally, so it is not listed.
+                    If Not client.Task.IsCompleted Then Me.clientTasks.Add(client.Task)
                 Catch e As ObjectDisposedException
                     ' TcpListener has been stopped/disposed.
                     Exit While
