@@ -133,11 +133,10 @@ Partial Public Class FrmMain
                                 Else
 
                                     ' An empty or unrecognised unit is treated as months, and the
-                                    ' reassignment is what later validade_op rows read. Only dados
-                                    ' is written in this branch, so expressaopre keeps whatever
-                                    ' the row already held.
+                                    ' reassignment is what later validade_op rows read.
                                     tipovalidade = "meses"
                                     C1F2(xx, "dados") = Format(Now.AddMonths(IIf(IsDBNull(rs.Fields(nomecampo).Value) = True, 0, rs.Fields(nomecampo).Value)), strformatdata)
+                                    C1F2(xx, "expressaopre") = Format(Now.AddMonths(IIf(IsDBNull(rs.Fields(nomecampo).Value) = True, 0, rs.Fields(nomecampo).Value)), strformatdata)
 
                                 End If
 
@@ -166,6 +165,7 @@ Partial Public Class FrmMain
 
                                     tipovalidade = "meses"
                                     C1F2(xx, "dados") = Format(Now.AddMonths(IIf(IsDBNull(rs.Fields(nomecampo).Value) = True, 0, rs.Fields(nomecampo).Value)), "d")
+                                    C1F2(xx, "expressaopre") = Format(Now.AddMonths(IIf(IsDBNull(rs.Fields(nomecampo).Value) = True, 0, rs.Fields(nomecampo).Value)), "d")
 
                                 End If
 
@@ -221,8 +221,6 @@ Partial Public Class FrmMain
 
                         ' Extra attributes are matched in up to three steps: internal name and
                         ' description together, then description alone, then internal name alone.
-                        ' When the first query returns rows, the values written come from the
-                        ' query by internal name alone, not from rs2.
                         Try
 
                             rs2 = New ADODB.Recordset
@@ -393,16 +391,17 @@ Partial Public Class FrmMain
                                         C1F2(xx, "dados") = Nothing
 
                                     End If
+                                    rsX.Close()
 
                                 End If
+                                rs21.Close()
 
                             Else
 
                                 ' Reached when the first query found rows. Values are read from
-                                ' this query, which matches on internal name alone and ignores the
-                                ' description.
+                                ' this query, which matches on internal name and description too.
                                 strSQL = "SELECT produtosdadosadd.valortext,produtosdadosadd.valorInt,produtosdadosadd.valorDouble,produtosdadosadd.valorData,produtosdadosadd.valorlongtext,dadosadd.tipocampo,dadosadd.nomecampo, dadosadd.descricao FROM produtosdadosadd inner join dadosadd on" &
-                                " produtosdadosadd.iddadosadd = dadosadd.iddadosadd where produtosdadosadd.idProduto = " & Str(eptIdProduto) & " and dadosadd.nomecampo = '" & DoubleApice(nomecampo) & "'"
+                                " produtosdadosadd.iddadosadd = dadosadd.iddadosadd where produtosdadosadd.idProduto = " & Str(eptIdProduto) & " and dadosadd.nomecampo = '" & DoubleApice(nomecampo) & "' and dadosadd.Descricao = '" & DoubleApice(Campo) & "'"
 
                                 Dim rs22 As New ADODB.Recordset
 
@@ -480,6 +479,7 @@ Partial Public Class FrmMain
                                     C1F2(xx, "dados") = Nothing
 
                                 End If
+                                rs22.Close()
 
                             End If
 
@@ -547,8 +547,9 @@ Partial Public Class FrmMain
                         If rsOP.RecordCount > 0 Then
 
                             ' The order date is read once and used both formatted and raw.
-                            ' valororig always takes the unformatted value.
-                            Dim dataop As Date = IIf(IsDBNull(rsOP.Fields("DataOP").Value) = True, "", rsOP.Fields("DataOP").Value)
+                            ' valororig always takes the unformatted value. A null DataOP
+                            ' formats as the default Date, and the unformatted cells get "".
+                            Dim dataop As Date = IIf(IsDBNull(rsOP.Fields("DataOP").Value) = True, Nothing, rsOP.Fields("DataOP").Value)
 
                             If strformatdata <> "" Then
 
@@ -575,13 +576,13 @@ Partial Public Class FrmMain
                         strSQL = "select DataOP from ordemprod where idordemprod = " & Str(eptIdOrdemProd)
                         rsOP.Open(strSQL, cn)
 
-                        ' If the order id matches no row, dataop keeps the default value of Date
-                        ' and the expiry is counted from that.
+                        ' If the order id matches no row, or its DataOP is null, dataop keeps
+                        ' the default value of Date and the expiry is counted from that.
                         Dim dataop As Date
 
                         If rsOP.RecordCount > 0 Then
 
-                            dataop = IIf(IsDBNull(rsOP.Fields("DataOP").Value) = True, "", rsOP.Fields("DataOP").Value)
+                            dataop = IIf(IsDBNull(rsOP.Fields("DataOP").Value) = True, Nothing, rsOP.Fields("DataOP").Value)
 
                         End If
 

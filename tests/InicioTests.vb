@@ -201,6 +201,22 @@ Public Class InicioTests
         Fecha(f)
     End Sub
 
+    ' J11 (issue 28): an order without a date, listed by "see all orders" (Button5, read on the next reload), still fills every field.
+    <Fact>
+    Public Sub OrdemSemDataPreencheOsCampos()
+        Sql("insert into OpcoesForm (idOpcoesForm,IdLinhaProd) values (7501,75)",
+            "insert into etiquetas (idEtiquetas,nome,CodZPL) values (7501,'Layout 7501','^XA^XZ')",
+            "insert into etiquetasMov (idEtiquetas,campo,campoTipo,formato,origem,campoInterno,campoZPL) values (7501,'Data','DateTime','','producao','datahoraop','@D@')," &
+            "(7501,'Validade','DateTime','yyyyMMdd','producao','validade_op','@V@'),(7501,'Produto','String','','produtos','Descricao3','@P@')",
+            "insert into Produtos (idProduto,Descricao3,validade,tipovalidade,idEtiquetas) values (7501,'Leite Teste',3,'dias',7501)",
+            "insert into OrdemProd (idOrdemProd,DataOP,IdLinhaProd,IdEtiquetas,IdProduto) values (7501,null,75,7501,7501)")
+        Dim f = Estacao(7501)
+        Chama(f, "Button5_Click", Nothing, EventArgs.Empty) : Chama(f, "Button5_Click", Nothing, EventArgs.Empty)
+        Escolhe(f.CbOrdemProd, 7501)
+        Assert.Equal({"", "Leite Teste"}, {CStr(f.C1F2(1, "dados")), CStr(f.C1F2(3, "dados"))})
+        Fecha(f)
+    End Sub
+
     ' J12, J13: a layout chosen by hand loads its fields in order and its template; a product without its own label fills them.
     <Fact>
     Public Sub LayoutEProdutoEscolhidosEnchemC1F2()
