@@ -60,7 +60,8 @@ Partial Public Class FrmMain
                     .Item(.Rows.Count - 1, "expressao") = IIf(IsDBNull(rstItensLote.Fields("expressao").Value), "", rstItensLote.Fields("expressao").Value)
                     .Item(.Rows.Count - 1, "Campo") = IIf(IsDBNull(rstItensLote.Fields("Campo").Value), "", rstItensLote.Fields("Campo").Value)
                     ' campoTipo is compared case-sensitively. Types other than these four leave
-                    ' column 3 without a typed style.
+                    ' column 3 without a typed style. Int32, DateTime and double rows each get a
+                    ' style of their own, so each keeps its own format.
                     If campoformatovar = "String" Then
                         Dim csa As C1.Win.C1FlexGrid.CellStyle
                         csa = .Styles.Add("String")
@@ -68,30 +69,30 @@ Partial Public Class FrmMain
                         .SetCellStyle(.Rows.Count - 1, 3, .Styles("String"))
                     ElseIf campoformatovar = "Int32" Then
                         Dim csb As C1.Win.C1FlexGrid.CellStyle
-                        csb = .Styles.Add("Int32")
+                        csb = .Styles.Add("Int32" & (.Rows.Count - 1))
                         csb.DataType = Type.GetType("System.Int32")
                         ' IIf evaluates both branches, so the field is read even when it is NULL.
                         ' A format is only applied when formato is not empty.
                         If IIf(IsDBNull(rstItensLote.Fields("formato").Value), "", rstItensLote.Fields("formato").Value) <> "" Then
                             csb.Format = IIf(IsDBNull(rstItensLote.Fields("formato").Value), "", rstItensLote.Fields("formato").Value).ToString
                         End If
-                        .SetCellStyle(.Rows.Count - 1, 3, .Styles("Int32"))
+                        .SetCellStyle(.Rows.Count - 1, 3, csb)
                     ElseIf campoformatovar = "DateTime" Then
                         Dim csc As C1.Win.C1FlexGrid.CellStyle
-                        csc = .Styles.Add("DateTime")
+                        csc = .Styles.Add("DateTime" & (.Rows.Count - 1))
                         csc.DataType = Type.GetType("System.DateTime")
                         If IIf(IsDBNull(rstItensLote.Fields("formato").Value), "", rstItensLote.Fields("formato").Value) <> "" Then
                             csc.Format = IIf(IsDBNull(rstItensLote.Fields("formato").Value), "", rstItensLote.Fields("formato").Value).ToString
                         End If
-                        .SetCellStyle(.Rows.Count - 1, 3, .Styles("DateTime"))
+                        .SetCellStyle(.Rows.Count - 1, 3, csc)
                     ElseIf campoformatovar = "double" Then
                         Dim csd As C1.Win.C1FlexGrid.CellStyle
-                        csd = .Styles.Add("double")
+                        csd = .Styles.Add("double" & (.Rows.Count - 1))
                         csd.DataType = Type.GetType("System.Double")
                         If IIf(IsDBNull(rstItensLote.Fields("formato").Value), "", rstItensLote.Fields("formato").Value) <> "" Then
                             csd.Format = IIf(IsDBNull(rstItensLote.Fields("formato").Value), "", rstItensLote.Fields("formato").Value).ToString
                         End If
-                        .SetCellStyle(.Rows.Count - 1, 3, .Styles("Double"))
+                        .SetCellStyle(.Rows.Count - 1, 3, csd)
                     End If
                     rstItensLote.MoveNext()
                 End While
@@ -298,7 +299,7 @@ Partial Public Class FrmMain
             End If
 
         Catch ex As Exception
-
+            LblError.Text = ex.Message
         End Try
         ConexaoLocal.Close()
         ConexaoLocal = Nothing

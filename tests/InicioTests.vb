@@ -235,4 +235,17 @@ Public Class InicioTests
         Assert.Equal({"Manteiga Teste", "Dalnovio", Format(Now.AddDays(2), "yyyyMMdd"), "cor"}, Enumerable.Range(1, 4).Select(Function(i) CStr(f.C1F2(i, "dados"))))
         Fecha(f)
     End Sub
+
+    ' J12 (issue 28): with IsConverteZPL=1, a template stored as plain text cannot be decoded: the station shows the error.
+    <Fact>
+    Public Sub LayoutQueNaoDecodificaMostraOErro()
+        Sql("insert into OpcoesForm (idOpcoesForm,IdLinhaProd) values (7601,76)", "insert into etiquetas (idEtiquetas,nome,CodZPL) values (7601,'Layout 7601','^XA^XZ')")
+        Dim f = Estacao(7601)
+        vIsConvertZPL = 1
+        Escolhe(f.CbEtiqueta, 7601)
+        vIsConvertZPL = 0
+        Assert.Equal("", f.xCodigoZPLBruto.ToString)
+        Assert.NotEqual("", f.LblError.Text)
+        Fecha(f)
+    End Sub
 End Class
