@@ -9,7 +9,7 @@ Partial Public Class FrmMain
     Private Function CarregaDados(ByVal eptCodigoLido As String, ByVal eptTemperatura As String, ByVal eptSerialLido As String, Optional ByVal eptConferido As Int32 = 0, Optional ByVal eptAplicador As Int32 = 1, Optional ByVal eptIdOrdemProd As Long = 0, Optional ByVal eptPeso As Double = 0, Optional ByVal eptCodZP As String = "", Optional ByVal eptIdProduto As Long = 0) As Long
         If BtStart.Text = "Start" Then Return 0
         Dim vSQL As String = ""
-        Dim eCn As New Connection
+        Dim eCn As Connection = Nothing
         Dim eRs As Recordset
         Dim vExpedido As Boolean = False
         Dim vIdProducao As Long
@@ -62,12 +62,13 @@ Partial Public Class FrmMain
 
                 eRs = New Recordset
 
+                ' The id this connection's insert just made, whatever other terminals insert meanwhile.
                 If vDataBaseTipo = "MySQL" Then
-                    vSQL = "select idProducao from producao order by idProducao desc limit 1"
+                    vSQL = "select LAST_INSERT_ID() as idProducao"
                 ElseIf vDataBaseTipo = "SQLServer" Then
-                    vSQL = "select top 1 idProducao from producao order by idProducao desc"
+                    vSQL = "select @@IDENTITY as idProducao"
                 Else
-                    vSQL = "select idProducao from producao order by idProducao desc limit 1"
+                    vSQL = "select LAST_INSERT_ID() as idProducao"
                 End If
 
                 eRs.Open(vSQL, eCn, CursorTypeEnum.adOpenKeyset)

@@ -387,4 +387,20 @@ Public Class ProducaoTests
         End Try
     End Sub
 
+    ' Issue 28: with the database gone when the unit is recorded, CarregaDados shows the error and returns 0.
+    <Fact>
+    Public Sub RegistroSemBancoMostraOErro()
+        Estacao("Manual")
+        Dim f = Abre()
+        Dim banco = xBancoDeDados
+        Try
+            xBancoDeDados = "zv_sem_banco"
+            Assert.Equal(0L, Chama(f, "CarregaDados", "1", "0", "", 0, 1, 5L, 1.5, "", 1L))
+            Assert.NotEqual("", f.LblError.Text)
+        Finally
+            xBancoDeDados = banco
+            Fecha(f)
+        End Try
+    End Sub
+
 End Class
