@@ -221,13 +221,13 @@ Partial Public Class FrmMain
                 If ean13tag.Length <> OPT_OHTD Then
                     MsgBox($"O código de barras formado {ean13tag} deve possuir 12 dígitos para cálculo do dígito verificador, mas possui {ean13tag.Length.ToString}. Para prosseguir, corrija o cadastro da etiqueta e/ou produto no módulo CADASTRO do CALVETO CODE.", MsgBoxStyle.Exclamation, "Calcular dígito EAN-13")
                     serv.Logging(Serv.LogNivel.ERRO, $"CriaZPLFromC1F2: tamanho inválido de EAN 13 para o código [{ean13tag}]", "")
-                    Exit Sub
+                    Throw New FormatException("EAN-13: " & ean13tag)
                 Else
                     Dim digitoEan13 As String = CalculateEan13Checksum(ean13tag)
                     If digitoEan13 = "-" Then
                         MsgBox($"Erro no cálculo do dígito verificador para o código de barras {ean13tag}. Para prosseguir, corrija o cadastro da etiqueta e/ou produto no módulo CADASTRO do CALVETO CODE.", MsgBoxStyle.Exclamation, "Calcular dígito EAN-13")
                         serv.Logging(Serv.LogNivel.ERRO, $"CriaZPLFromC1F2: Erro no cálculo do dígito verificador para o código de barras {ean13tag}", "")
-                        Exit Sub
+                        Throw New FormatException("EAN-13: " & ean13tag)
                     End If
                     'CalculateEan13Checksum que está ok
                     sb = sb.Replace(TagDigEan13, digitoEan13)
@@ -235,15 +235,16 @@ Partial Public Class FrmMain
 
 
             End If
-            ' Not reached on an EAN-13 failure, so the previous ZPL remains.
+            ' Not reached on any failure: the Catch below hands it to the caller, so the previous
+            ' label is not sent again.
             xyCodigoZPLNew = sb
 
             If ModuloSupervisorio.apenasImpressao = False Then
+                Dim CnLinha As ADODB.Connection = Nothing
                 Try
 
                     ' Deixei uma propriedade no módulo para informar se Imprime ou não
                     ' No caso em que apenas imprimimos, precisa haver essa info
-                    Dim CnLinha As ADODB.Connection
                     CnLinha = ModuloSupervisorio.ConectarDB()
 
                     Dim sSQL As String
@@ -290,6 +291,7 @@ Partial Public Class FrmMain
 
                 Catch ex As Exception
                     ' Database errors are only logged; the label ZPL is already built.
+                    If CnLinha IsNot Nothing Then CnLinha.Close()
                     servLog.Logging(Serv.LogNivel.DEBUG, "Catch em CriaZPLFromC1f2: Final(Update Producao)." & vbCrLf & ex.Message & vbCrLf & ex.StackTrace, "")
                 End Try
             End If
@@ -297,7 +299,8 @@ Partial Public Class FrmMain
 
 
         Catch ex As Exception
-            servLog.Logging(Serv.LogNivel.DEBUG, "Catch em CriaZPLFromC1f2: Geral" & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & vbCrLf & vConferirPeso.ToString, "")
+            servLog.Logging(Serv.LogNivel.ERRO, "Catch em CriaZPLFromC1f2: Geral" & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & vbCrLf & vConferirPeso.ToString, "")
+            Throw
         End Try
 
     End Sub

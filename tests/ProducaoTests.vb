@@ -387,6 +387,28 @@ Public Class ProducaoTests
         End Try
     End Sub
 
+    ' Issue 28: the layout, edited to ask for an EAN-13 digit with no barcode, fails to build: the error shows, the last label is not sent again.
+    <Fact>
+    Public Sub EtiquetaQueFalhaNaoReenviaAAnterior()
+        Estacao("Manual")
+        Sql("update OrdemProd set QtPrevista=5")
+        Dim f = Abre()
+        Try
+            f.Ck03.Checked = True
+            Assert.True(Espera(Function() imp.Etiquetas = 1), imp.Recebido)
+            Sql("insert into etiquetasMov (idEtiquetas,campo,origem,campoInterno,campoZPL) values (3,'Digito','producao','digitoEan13','@dv@')")
+            f.BtStart.PerformClick()
+            f.CbOrdemProd.SelectedIndex = 0 : f.CbOrdemProd.SelectedIndex = 1
+            f.BtStart.PerformClick()
+            f.Ck03.Checked = False : f.LblError.Text = ""
+            f.Ck03.Checked = True
+            Assert.False(Espera(Function() imp.Etiquetas = 2, 1), imp.Recebido)
+            Assert.NotEqual("", f.LblError.Text)
+        Finally
+            Fecha(f)
+        End Try
+    End Sub
+
     ' Issue 28: with the database gone when the unit is recorded, CarregaDados shows the error and returns 0.
     <Fact>
     Public Sub RegistroSemBancoMostraOErro()
