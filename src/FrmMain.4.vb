@@ -71,7 +71,7 @@ Partial Public Class FrmMain
             xSaidaSinalizador = IIf(IsDBNull(rst.Fields("SaidaSinalizador").Value) = True, "", rst.Fields("SaidaSinalizador").Value)
 
             ' Null and 0 both mean off; any other stored value turns weight checking on.
-            vConferirPeso = IIf(IsDBNull(rst.Fields("conferir_peso").Value) = True, False, IIf(rst.Fields("conferir_peso").Value = 0, False, True))
+            vConferirPeso = If(IsDBNull(rst.Fields("conferir_peso").Value) = True, False, IIf(rst.Fields("conferir_peso").Value = 0, False, True))
 
         End If
         rst.Close()

@@ -179,6 +179,16 @@ Public Class InicioTests
         Fecha(f) : dev.Stop()
     End Sub
 
+    ' J8: a null conferir_peso is weight checking off; the rest of the row still loads.
+    <Fact>
+    Public Sub EstacaoComConferirPesoNuloCarrega()
+        Sql("insert into OpcoesForm (idOpcoesForm,Texto,IdLinhaProd,SaidaRejeito,conferir_peso) values (7202,'Sem Peso',72,2,null)")
+        Dim f = Estacao(7202)
+        Assert.Equal({"Sem Peso", "B"}, {f.Text, f.vSaidaRejeito})
+        Assert.False(f.gbFIFOPeso.Visible)
+        Fecha(f)
+    End Sub
+
     ' J11, J12 (IsConverteZPL=1): the order brings its layout and product, locks both and fills C1F2 and the decoded template.
     <Fact>
     Public Sub OrdemSelecionadaTrazLayoutProdutoECampos()
