@@ -196,6 +196,8 @@ Partial Public Class FrmMain
         End If
         rsPallet.Close()
         rsPallet = Nothing
+        cn.Close()
+        cn = Nothing
 
         C1F6.EndUpdate()
     End Sub

@@ -65,6 +65,12 @@ Public Module BancoDeTeste
         rs.Close() : c.Close()
     End Function
 
+    ''' <summary>Sessions open on the test database once the idle pooled ones are closed: a connection never closed stays counted.</summary>
+    Public Function Conexoes() As Integer
+        MySqlConnector.MySqlConnection.ClearAllPools()
+        Return CInt(Valor("select count(*) from information_schema.processlist where db = database()"))
+    End Function
+
     ''' <summary>Pumps the forms' messages until cond holds, for at most segundos.</summary>
     Public Function Espera(cond As Func(Of Boolean), Optional segundos As Integer = 5) As Boolean
         Dim fim = Now.AddSeconds(segundos)

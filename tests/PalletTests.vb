@@ -113,6 +113,22 @@ Public Class PalletTests
         Fecha(f)
     End Sub
 
+    ' J38: while stopped, a pallet row lists its labels; each row change leaves no connection open.
+    <Fact>
+    Public Sub LinhaDoPalletListaOsRGsSemDeixarConexoes()
+        Ordem(440)
+        Dim f = Abre(440)
+        Caixas(440, Valor("select idPallet from Pallet where IdOrdemProd = 440"), "4400001")
+        Chama(f, "CarregaDadosReport")
+        Dim antes = Conexoes()
+        For i = 1 To 3
+            Chama(f, "C1F4_RowColChange", f.C1F4, EventArgs.Empty)
+        Next
+        Assert.Equal("4400001", f.C1F6(1, "RG"))
+        Assert.InRange(Conexoes(), 0, antes)
+        Fecha(f)
+    End Sub
+
     Private Function Rejeito(lido As String) As Object
         Return Valor("select MotivoRejeito from Rejeitadas where CodigoPequeno = '" & lido & "' order by idRejeitadas desc")
     End Function
