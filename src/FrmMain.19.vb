@@ -359,12 +359,12 @@ Partial Public Class FrmMain
     Dim vconta As Integer
     Dim xsql As String
     Dim xcon As New ADODB.Connection
+    Dim xidStartProducao As Long
     Try
       xcon = ConectarDB()
       Dim rst As New ADODB.Recordset
       xsql = "SELECT startproducao.idStartProducao,startproducao.IdOrdemProd,startproducao.Usuario FROM startproducao inner join OrdemProd on startproducao.idordemprod = ordemprod.idOrdemProd where statusExecucao = 1 and idLinhaProd = " & Str(vIdLinhaProd) & " and OrdemProd.idStatusOp >= 1 and OrdemProd.idStatusOP <=2 and OrdemProd.DataOP <= '" & Format(Now, "yyyy-MM-dd") & " 23:59:59' order by startproducao.datahora limit 1"
       rst.Open(xsql, xcon, 1, -1)
-      Dim xidStartProducao As Long
       Dim xIdOrdemProd As Long
       Dim xUser As String
       If rst.RecordCount > 0 Then
@@ -380,8 +380,7 @@ Partial Public Class FrmMain
       rst = Nothing
       If xidStartProducao > 0 Then
         ' Setting status 2 before loading keeps the next timer tick from picking the same
-        ' request again. If a later step throws, the request stays at 2 and the error is
-        ' ignored.
+        ' request again. If a later step throws before the start, the request goes back to 1.
         xsql = "update startproducao set StatusExecucao = 2 where idStartProducao = " & Str(xidStartProducao)
         xcon.Execute(xsql)
         TimerStartProd.Enabled = False
@@ -406,8 +405,21 @@ Partial Public Class FrmMain
         Next
         BtStart_Click(Nothing, Nothing)
       End If
+      xcon.Close()
+      xcon = Nothing
     Catch ex As Exception
-
+      ' The error is shown. A request that did not start goes back to pending and polling
+      ' resumes.
+      LblError.Text = ex.Message
+      Try
+        If xidStartProducao > 0 And BtStart.Text = "Start" Then
+          TimerStartProd.Enabled = True
+          Consulta(xcon, "update startproducao set StatusExecucao = 1 where idStartProducao = ?", xidStartProducao)
+        End If
+        xcon.Close()
+      Catch
+        ' Only the clean-up failed here; the error above is already shown.
+      End Try
     End Try
   End Sub
   ''' <summary>

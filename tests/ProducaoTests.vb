@@ -258,6 +258,22 @@ Public Class ProducaoTests
         End Try
     End Sub
 
+    ' J18: a poll of the empty queue while stopped leaves no connection open.
+    <Fact>
+    Public Sub FilaVaziaNaoDeixaConexoesAbertas()
+        Estacao("Manual")
+        Dim f = Abre(False)
+        Try
+            Dim antes = Conexoes()
+            For i = 1 To 3
+                Chama(f, "TimerStartProd_Tick", Nothing, Nothing)
+            Next
+            Assert.InRange(Conexoes(), 0, antes)
+        Finally
+            Fecha(f)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub EntradasBigBagBalanca50KgEBalancasExtraProduzemAteQuantidadeExata()
         Dim ext = Escuta()
