@@ -196,6 +196,8 @@ Partial Public Class FrmMain
                             mydbAdmin.Close()
                             mydbAdmin = Nothing
                         Else
+                            mydbAdmin.Close()
+                            mydbAdmin = Nothing
                             Exit Sub
                         End If
                     Else
@@ -205,6 +207,9 @@ Partial Public Class FrmMain
                         mydbAdmin = Nothing
                         Exit Sub
                     End If
+                Else
+                    mydbAdmin.Close()
+                    mydbAdmin = Nothing
                 End If
             Else
                 'Manda atualizar o startProdução transferir para o terminal

@@ -159,6 +159,7 @@ Partial Public Class FrmMain
     Catch ex As Exception
       ' On failure, xSerial and xXML are left unset. Only xError carries the message.
       xArquivo.xError = ex.Message
+      If Not IsNothing(xcon) Then xcon.Close()
       Return xArquivo
     End Try
   End Function
