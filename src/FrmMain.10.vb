@@ -596,20 +596,20 @@ Partial Public Class FrmMain
         Dim vIdPallet As Long
 
 
-        ' The newest row by idPallet is taken as the pallet just inserted. That holds only while
-        ' no other pallet is inserted between the two statements. Any database type that is not
-        ' SQLServer uses the LIMIT syntax.
+        ' The pallet just inserted is read back by the id that this connection's insert generated,
+        ' so a pallet inserted meanwhile by another terminal is not taken. Any database type that
+        ' is not SQLServer uses LAST_INSERT_ID().
         If vDataBaseTipo = "MySQL" Then
 
-            mySQL = "select idPallet,RgPallet from Pallet order by idPallet desc limit 1"
+            mySQL = "select idPallet,RgPallet from Pallet where idPallet = LAST_INSERT_ID()"
 
         ElseIf vDataBaseTipo = "SQLServer" Then
 
-            mySQL = "select top 1 idPallet,RgPallet from Pallet order by idPallet desc"
+            mySQL = "select idPallet,RgPallet from Pallet where idPallet = @@IDENTITY"
 
         Else
 
-            mySQL = "select idPallet,RgPallet from Pallet order by idPallet desc limit 1"
+            mySQL = "select idPallet,RgPallet from Pallet where idPallet = LAST_INSERT_ID()"
 
         End If
 

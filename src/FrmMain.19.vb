@@ -115,8 +115,8 @@ Partial Public Class FrmMain
   End Function
 
   ''' <summary>
-  ''' Builds the pallet XML. The serial is the highest idMecaLux read right after inserting a
-  ''' placeholder row, so the insert must come first. Callers treat an empty xError as success.
+  ''' Builds the pallet XML. The serial is the idMecaLux of the placeholder row that this
+  ''' connection inserts, so the insert must come first. Callers treat an empty xError as success.
   ''' </summary>
   Private Function CriaArquivoXML_Mecalux(eptCodigo As String, eptQuant As Integer, eptUM As String, eptLote As String, eptdata As String, eptStatus As String) As ArquivoMecaLux
     Dim xArquivo As ArquivoMecaLux
@@ -129,7 +129,7 @@ Partial Public Class FrmMain
       xcon.Execute(xsql)
       Dim rst As ADODB.Recordset
       rst = New ADODB.Recordset
-      xsql = "select idMecaLux from MecaLux order by idMecalux desc limit 1"
+      xsql = "select idMecaLux from MecaLux where idMecaLux = LAST_INSERT_ID()"
       rst.Open(xsql, xcon, 1, -1)
       Dim idMecalux As Long = rst.Fields("idMecaLux").Value
       rst.Close()
