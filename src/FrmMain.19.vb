@@ -73,18 +73,21 @@ Partial Public Class FrmMain
         End If
         Dim xarq As ArquivoMecaLux = CriaArquivoXML_Mecalux(xcodiceSev, eptQuant, "CX", xidtab_In, xidreg_In, eptTipo)
         If xarq.xError = "" Then
+          ' The serial exists once the XML is built, so the label carries it even when the file
+          ' cannot be written. A failed build or write is shown in LblError; after a failed
+          ' build the serial stays at eighteen zeros.
+          xSerialeGerado = xarq.xSerial
           Try
             ' File name is "ASN01", then yyyyMMddHHmmss, then "000.xml". Two pallets written in
             ' the same second get the same name, and StreamWriter(path) overwrites the file.
             Dim sw As New System.IO.StreamWriter(vPastaMecalux & "\ASN01" & Format(Now.Year, "0000") & Format(Now.Month, "00") & Format(Now.Day, "00") & Format(Now.Hour, "00") & Format(Now.Minute, "00") & Format(Now.Second, "00") & "000.xml")
             sw.Write(xarq.xXML)
             sw.Close()
-            ' If the XML build or the file write fails, the serial stays at eighteen zeros and
-            ' the label prints with that value.
-            xSerialeGerado = xarq.xSerial
           Catch ex As Exception
-
+            LblError.Text = ex.Message
           End Try
+        Else
+          LblError.Text = xarq.xError
         End If
 
       End If
@@ -92,12 +95,14 @@ Partial Public Class FrmMain
     End If
     Try
       Dim xdatHoraini As DateTime = Now
-      ' This must be set before the worker starts, because DoWork reads it. If BackPrinter is
-      ' already busy, this pallet gets no label.
+      ' The worker gets its own copy of the label. While it is still busy with the previous
+      ' one, this label prints here, after that one.
       xSerialePalletMecalux = xSerialeGerado
+      Dim xZPLPallet As String = vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM)
       If Not BackPrinter.IsBusy Then
-        BackPrinter.RunWorkerAsync()
-
+        BackPrinter.RunWorkerAsync(xZPLPallet)
+      Else
+        BackPrinter_DoWork(BackPrinter, New System.ComponentModel.DoWorkEventArgs(xZPLPallet))
       End If
 
 
@@ -165,26 +170,28 @@ Partial Public Class FrmMain
   End Function
 
   ''' <summary>
-  ''' Runs on the worker thread and uses only the label fields set before RunWorkerAsync. With
-  ''' vIsPrinterManual = 1, "_IP" sends the label to the manual printer's IP, "_NOPRINT" prints
-  ''' nothing, and any other value is a printer name.
+  ''' Prints the label passed in e.Argument, one at a time. With vIsPrinterManual = 1, "_IP" sends
+  ''' the label to the manual printer's IP, "_NOPRINT" prints nothing, and any other value is a
+  ''' printer name.
   ''' </summary>
   Private Sub BackPrinter_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackPrinter.DoWork
-    If vIsPrinterManual = 1 Then
-      If vPrinterManual = "_IP" Then
-        EnviaZebra(vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM), vPrinterManualIP, vPrinterManualPorta)
-      ElseIf vPrinterManual = "_NOPRINT" Then
-        Return
+    SyncLock BackPrinter
+      If vIsPrinterManual = 1 Then
+        If vPrinterManual = "_IP" Then
+          EnviaZebra(e.Argument, vPrinterManualIP, vPrinterManualPorta)
+        ElseIf vPrinterManual = "_NOPRINT" Then
+          Return
+        Else
+          ImprimeZPL(e.Argument, vPrinterManual)
+        End If
       Else
-        ImprimeZPL(vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM), vPrinterManual)
+        If vPrinterDireta = 1 Then
+          EnviaZebra(e.Argument, vIpZebra1, vPortaZebra1)
+        Else
+          ImprimeZPL(e.Argument, vPrinterZebra1)
+        End If
       End If
-    Else
-      If vPrinterDireta = 1 Then
-        EnviaZebra(vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM), vIpZebra1, vPortaZebra1)
-      Else
-        ImprimeZPL(vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM), vPrinterZebra1)
-      End If
-    End If
+    End SyncLock
   End Sub
 
 #Region "Conferencia Mecalux"

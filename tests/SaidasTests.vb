@@ -312,6 +312,29 @@ Public Class SaidasTests
         End Try
     End Sub
 
+    ' Each unit gets its own label, also right after another; an ASN file that cannot be written is shown, and the label keeps its serial.
+    <Fact>
+    Public Sub J54_MecaluxEtiquetaCadaUnidadeEMostraFalhaDoArquivo()
+        Dim pasta = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, "zv_mecalux_62")).FullName
+        Dim p = Impressora()
+        Dim f = Estacao("", p, "PastaExportacao", pasta, "ZPLEtiquetaPallet", "^XA^FD999999999999999999^FS^XZ", "XMLPalletInCompleto", "<ASN/>")
+        Try
+            Sql("insert into Producao (idProducao,Etiqueta,IdOrdemProd) values (6101,'RG611',61),(6102,'RG612',61),(6103,'RG613',61)")
+            Dim serial = Function() Format(CLng(Valor("select max(idMecaLux) from mecalux")), "000000000000000000")
+            Dim etiquetas As New List(Of String)
+            For Each id In {6101L, 6102L, 6103L}
+                If id = 6103 Then vPastaMecalux = pasta & "\nada" : f.LblError.Text = ""
+                Chama(f, "CarregaDadosParaMecalux", id, 1, "BIN")
+                etiquetas.Add("^XA^FD" & serial() & "^FS^XZ")
+            Next
+            Assert.NotEqual("", f.LblError.Text)
+            Assert.Equal(etiquetas, etiquetas.Select(Function(e) Impresso(p)).OrderBy(Function(e) e))
+        Finally
+            Fecha(f)
+            p.Stop()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub UDPListenerImprimeODatagrama()
         Dim saida As New IO.StringWriter, antes = Console.Out
