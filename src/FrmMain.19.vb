@@ -496,15 +496,14 @@ Partial Public Class FrmMain
   End Sub
 
   ''' <summary>
-  ''' Keeps only digit characters. The loop stops at Length - 1, so the last character is never
-  ''' checked. For example, "A12B3" gives "12", and an empty string gives "".
+  ''' Keeps only digit characters. For example, "A12B3" gives "123", and an empty string gives "".
   ''' </summary>
   Private Function GetNumberStringa(eptString As String) As String
     Dim vconta As Integer
     Dim xret As String = ""
     Dim xchr As String
 
-    For vconta = 1 To eptString.Length - 1
+    For vconta = 1 To eptString.Length
       xchr = Mid(eptString, vconta, 1)
       If IsNumeric(xchr) Then
         xret = xret & xchr
