@@ -73,18 +73,21 @@ Partial Public Class FrmMain
         End If
         Dim xarq As ArquivoMecaLux = CriaArquivoXML_Mecalux(xcodiceSev, eptQuant, "CX", xidtab_In, xidreg_In, eptTipo)
         If xarq.xError = "" Then
+          ' The serial exists once the XML is built, so the label carries it even when the file
+          ' cannot be written. A failed build or write is shown in LblError; after a failed
+          ' build the serial stays at eighteen zeros.
+          xSerialeGerado = xarq.xSerial
           Try
             ' File name is "ASN01", then yyyyMMddHHmmss, then "000.xml". Two pallets written in
             ' the same second get the same name, and StreamWriter(path) overwrites the file.
             Dim sw As New System.IO.StreamWriter(vPastaMecalux & "\ASN01" & Format(Now.Year, "0000") & Format(Now.Month, "00") & Format(Now.Day, "00") & Format(Now.Hour, "00") & Format(Now.Minute, "00") & Format(Now.Second, "00") & "000.xml")
             sw.Write(xarq.xXML)
             sw.Close()
-            ' If the XML build or the file write fails, the serial stays at eighteen zeros and
-            ' the label prints with that value.
-            xSerialeGerado = xarq.xSerial
           Catch ex As Exception
-
+            LblError.Text = ex.Message
           End Try
+        Else
+          LblError.Text = xarq.xError
         End If
 
       End If
@@ -92,12 +95,14 @@ Partial Public Class FrmMain
     End If
     Try
       Dim xdatHoraini As DateTime = Now
-      ' This must be set before the worker starts, because DoWork reads it. If BackPrinter is
-      ' already busy, this pallet gets no label.
+      ' The worker gets its own copy of the label. While it is still busy with the previous
+      ' one, this label prints here, after that one.
       xSerialePalletMecalux = xSerialeGerado
+      Dim xZPLPallet As String = vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM)
       If Not BackPrinter.IsBusy Then
-        BackPrinter.RunWorkerAsync()
-
+        BackPrinter.RunWorkerAsync(xZPLPallet)
+      Else
+        BackPrinter_DoWork(BackPrinter, New System.ComponentModel.DoWorkEventArgs(xZPLPallet))
       End If
 
 
@@ -115,8 +120,8 @@ Partial Public Class FrmMain
   End Function
 
   ''' <summary>
-  ''' Builds the pallet XML. The serial is the highest idMecaLux read right after inserting a
-  ''' placeholder row, so the insert must come first. Callers treat an empty xError as success.
+  ''' Builds the pallet XML. The serial is the idMecaLux of the placeholder row that this
+  ''' connection inserts, so the insert must come first. Callers treat an empty xError as success.
   ''' </summary>
   Private Function CriaArquivoXML_Mecalux(eptCodigo As String, eptQuant As Integer, eptUM As String, eptLote As String, eptdata As String, eptStatus As String) As ArquivoMecaLux
     Dim xArquivo As ArquivoMecaLux
@@ -129,7 +134,7 @@ Partial Public Class FrmMain
       xcon.Execute(xsql)
       Dim rst As ADODB.Recordset
       rst = New ADODB.Recordset
-      xsql = "select idMecaLux from MecaLux order by idMecalux desc limit 1"
+      xsql = "select idMecaLux from MecaLux where idMecaLux = LAST_INSERT_ID()"
       rst.Open(xsql, xcon, 1, -1)
       Dim idMecalux As Long = rst.Fields("idMecaLux").Value
       rst.Close()
@@ -159,31 +164,34 @@ Partial Public Class FrmMain
     Catch ex As Exception
       ' On failure, xSerial and xXML are left unset. Only xError carries the message.
       xArquivo.xError = ex.Message
+      If Not IsNothing(xcon) Then xcon.Close()
       Return xArquivo
     End Try
   End Function
 
   ''' <summary>
-  ''' Runs on the worker thread and uses only the label fields set before RunWorkerAsync. With
-  ''' vIsPrinterManual = 1, "_IP" sends the label to the manual printer's IP, "_NOPRINT" prints
-  ''' nothing, and any other value is a printer name.
+  ''' Prints the label passed in e.Argument, one at a time. With vIsPrinterManual = 1, "_IP" sends
+  ''' the label to the manual printer's IP, "_NOPRINT" prints nothing, and any other value is a
+  ''' printer name.
   ''' </summary>
   Private Sub BackPrinter_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackPrinter.DoWork
-    If vIsPrinterManual = 1 Then
-      If vPrinterManual = "_IP" Then
-        EnviaZebra(vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM), vPrinterManualIP, vPrinterManualPorta)
-      ElseIf vPrinterManual = "_NOPRINT" Then
-        Return
+    SyncLock BackPrinter
+      If vIsPrinterManual = 1 Then
+        If vPrinterManual = "_IP" Then
+          EnviaZebra(e.Argument, vPrinterManualIP, vPrinterManualPorta)
+        ElseIf vPrinterManual = "_NOPRINT" Then
+          Return
+        Else
+          ImprimeZPL(e.Argument, vPrinterManual)
+        End If
       Else
-        ImprimeZPL(vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM), vPrinterManual)
+        If vPrinterDireta = 1 Then
+          EnviaZebra(e.Argument, vIpZebra1, vPortaZebra1)
+        Else
+          ImprimeZPL(e.Argument, vPrinterZebra1)
+        End If
       End If
-    Else
-      If vPrinterDireta = 1 Then
-        EnviaZebra(vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM), vIpZebra1, vPortaZebra1)
-      Else
-        ImprimeZPL(vZPLEtiquetaPallet.Replace("999999999999999999", xSerialePalletMecalux).Replace("@barcode@", vEtiquetaPLM).Replace("@produto@", vCodigoPLM & " - " & vDesc1PLM).Replace("@produto2@", vDesc2PLM), vPrinterZebra1)
-      End If
-    End If
+    End SyncLock
   End Sub
 
 #Region "Conferencia Mecalux"
@@ -360,12 +368,12 @@ Partial Public Class FrmMain
     Dim vconta As Integer
     Dim xsql As String
     Dim xcon As New ADODB.Connection
+    Dim xidStartProducao As Long
     Try
       xcon = ConectarDB()
       Dim rst As New ADODB.Recordset
       xsql = "SELECT startproducao.idStartProducao,startproducao.IdOrdemProd,startproducao.Usuario FROM startproducao inner join OrdemProd on startproducao.idordemprod = ordemprod.idOrdemProd where statusExecucao = 1 and idLinhaProd = " & Str(vIdLinhaProd) & " and OrdemProd.idStatusOp >= 1 and OrdemProd.idStatusOP <=2 and OrdemProd.DataOP <= '" & Format(Now, "yyyy-MM-dd") & " 23:59:59' order by startproducao.datahora limit 1"
       rst.Open(xsql, xcon, 1, -1)
-      Dim xidStartProducao As Long
       Dim xIdOrdemProd As Long
       Dim xUser As String
       If rst.RecordCount > 0 Then
@@ -381,8 +389,7 @@ Partial Public Class FrmMain
       rst = Nothing
       If xidStartProducao > 0 Then
         ' Setting status 2 before loading keeps the next timer tick from picking the same
-        ' request again. If a later step throws, the request stays at 2 and the error is
-        ' ignored.
+        ' request again. If a later step throws before the start, the request goes back to 1.
         xsql = "update startproducao set StatusExecucao = 2 where idStartProducao = " & Str(xidStartProducao)
         xcon.Execute(xsql)
         TimerStartProd.Enabled = False
@@ -407,8 +414,21 @@ Partial Public Class FrmMain
         Next
         BtStart_Click(Nothing, Nothing)
       End If
+      xcon.Close()
+      xcon = Nothing
     Catch ex As Exception
-
+      ' The error is shown. A request that did not start goes back to pending and polling
+      ' resumes.
+      LblError.Text = ex.Message
+      Try
+        If xidStartProducao > 0 And BtStart.Text = "Start" Then
+          TimerStartProd.Enabled = True
+          Consulta(xcon, "update startproducao set StatusExecucao = 1 where idStartProducao = ?", xidStartProducao)
+        End If
+        xcon.Close()
+      Catch
+        ' Only the clean-up failed here; the error above is already shown.
+      End Try
     End Try
   End Sub
   ''' <summary>
@@ -477,15 +497,14 @@ Partial Public Class FrmMain
   End Sub
 
   ''' <summary>
-  ''' Keeps only digit characters. The loop stops at Length - 1, so the last character is never
-  ''' checked. For example, "A12B3" gives "12", and an empty string gives "".
+  ''' Keeps only digit characters. For example, "A12B3" gives "123", and an empty string gives "".
   ''' </summary>
   Private Function GetNumberStringa(eptString As String) As String
     Dim vconta As Integer
     Dim xret As String = ""
     Dim xchr As String
 
-    For vconta = 1 To eptString.Length - 1
+    For vconta = 1 To eptString.Length
       xchr = Mid(eptString, vconta, 1)
       If IsNumeric(xchr) Then
         xret = xret & xchr
