@@ -311,9 +311,9 @@ Partial Public Class FrmMain
 
 
             If PLCLeitura.IsConnected Then
-                ' Reads 2 bits from data block OPT_OCRD starting at byte 0. Bit 0 is taken as the
+                ' Reads 2 bits from data block 10 starting at byte 0. Bit 0 is taken as the
                 ' print sensor.
-                vCoilsPLC = PLCLeitura.Read(DataType.DataBlock, OPT_OCRD, 0, S7.Net.VarType.Bit, 2, 0)
+                vCoilsPLC = PLCLeitura.Read(DataType.DataBlock, 10, 0, S7.Net.VarType.Bit, 2, 0)
                 vSinalSensorImpressao = vCoilsPLC(0)
                 ' Acts only on a change of the sensor bit. xTimeInicio is stamped on the rising
                 ' edge, and Ck03 follows both edges.
@@ -365,7 +365,7 @@ Partial Public Class FrmMain
             ' counter and leaves without logging.
             While state 'Sempre que True.
                 If PLCLeitura.IsConnected Then
-                    vCoilsPLC = PLCLeitura.Read(DataType.DataBlock, OPT_OCRD, 0, S7.Net.VarType.Bit, 2, 0)
+                    vCoilsPLC = PLCLeitura.Read(DataType.DataBlock, 10, 0, S7.Net.VarType.Bit, 2, 0)
                     vSinalSensorImpressao = vCoilsPLC(0)
                 Else
                     PLCLeitura.Open()

@@ -91,9 +91,8 @@ Partial Public Class FrmMain
             btnLimparFila.Visible = False
         End If
 
-        ' Option 0 and any unrecognised value both leave the reject output empty. Options 1 to 9
-        ' map to A through I, and the OPT_ constants map to J through O. Branches are tested in
-        ' order, so if an OPT_ constant equalled 1 to 9, the earlier letter would win.
+        ' Option 0 and any unrecognised value both leave the reject output empty. Options 1 to 15
+        ' map to A through O.
         If vIsRejeitoLeitor = 0 Then
             vSaidaRejeito = ""
         ElseIf vIsRejeitoLeitor = 1 Then
@@ -114,17 +113,17 @@ Partial Public Class FrmMain
             vSaidaRejeito = "H"
         ElseIf vIsRejeitoLeitor = 9 Then
             vSaidaRejeito = "I"
-        ElseIf vIsRejeitoLeitor = OPT_OCRD Then
+        ElseIf vIsRejeitoLeitor = 10 Then
             vSaidaRejeito = "J"
-        ElseIf vIsRejeitoLeitor = OPT_OHT Then
+        ElseIf vIsRejeitoLeitor = 11 Then
             vSaidaRejeito = "K"
-        ElseIf vIsRejeitoLeitor = OPT_OHTD Then
+        ElseIf vIsRejeitoLeitor = 12 Then
             vSaidaRejeito = "L"
-        ElseIf vIsRejeitoLeitor = OPT_OFD Then
+        ElseIf vIsRejeitoLeitor = 13 Then
             vSaidaRejeito = "M"
-        ElseIf vIsRejeitoLeitor = OPT_OVT Then
+        ElseIf vIsRejeitoLeitor = 14 Then
             vSaidaRejeito = "N"
-        ElseIf vIsRejeitoLeitor = OPT_OVTD Then
+        ElseIf vIsRejeitoLeitor = 15 Then
             vSaidaRejeito = "O"
         Else
             vSaidaRejeito = ""

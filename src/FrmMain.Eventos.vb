@@ -66,7 +66,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub TextBox3_TextChanged(sender As Object, e As EventArgs) Handles TextBox3.TextChanged
-        If TextBox3.Lines.Count > OPT_OCRD Then
+        If TextBox3.Lines.Count > 10 Then
         End If
         ' Each frame ends its line, so the last complete reading is the line before the empty last
         ' one. Num1 is the bag scale's divisor, e.g. 25300 / 1000 = 25.3 kg, the unit that
@@ -131,7 +131,7 @@ Partial Public Class FrmMain
 
         ' Readings of 12 characters or fewer are ignored, which also skips partial strings copied
         ' in by TimerBalanca50KG.
-        If Me.TxtSerialBalanca50KG.Text.Length > OPT_OHTD Then
+        If Me.TxtSerialBalanca50KG.Text.Length > 12 Then
             Dim strtmp As String = TxtSerialBalanca50KG.Text.Replace(Chr(2), "")
             ' A reading is used only if it holds the "4p" or "=p" marker; with both markers
             ' removed, the rest must be numeric.
@@ -158,7 +158,7 @@ Partial Public Class FrmMain
             C1Peso.Value = C1Peso2.Value * 1000
             ' In 50 kg serial mode the production button is enabled again only while the weight is
             ' under 20.
-            If C1Peso2.Value < OPT_DATA Then
+            If C1Peso2.Value < 20 Then
                 BotaoProducao.Enabled = True
             End If
         End If
@@ -455,12 +455,12 @@ Next0:
         Ck07.Checked = xEntradas(7)
         Ck08.Checked = xEntradas(8)
         Ck09.Checked = xEntradas(9)
-        Ck10.Checked = xEntradas(OPT_OCRD)
-        Ck11.Checked = xEntradas(OPT_OHT)
-        Ck12.Checked = xEntradas(OPT_OHTD)
-        Ck13.Checked = xEntradas(OPT_OFD)
-        Ck14.Checked = xEntradas(OPT_OVT)
-        Ck15.Checked = xEntradas(OPT_OVTD)
+        Ck10.Checked = xEntradas(10)
+        Ck11.Checked = xEntradas(11)
+        Ck12.Checked = xEntradas(12)
+        Ck13.Checked = xEntradas(13)
+        Ck14.Checked = xEntradas(14)
+        Ck15.Checked = xEntradas(15)
         Ck16.Checked = xEntradas(16)
     End Sub 'TimerPlaca_Tick
     Private Sub BackPlaca_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackPlaca.DoWork

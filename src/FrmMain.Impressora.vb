@@ -453,9 +453,8 @@ Partial Public Class FrmMain
                 If TxtSerialBalanca.Text.Contains("@") Then
                     Dim vBalIn As String = TxtSerialBalanca.Text.Replace(Chr(3), "").Replace(Chr(2), "").Replace("@", "")
                     Dim vPeso As String
-                    ' The length limit reuses OPT_OVTD (15). Frames of 15 characters or fewer give
-                    ' weight 0.
-                    If TxtSerialBalanca.Text.Length > OPT_OVTD Then
+                    ' Frames of 15 characters or fewer give weight 0.
+                    If TxtSerialBalanca.Text.Length > 15 Then
                         Dim vArrStr() As String = Split(vBalIn, "|")
                         ' In '@' frames the weight is the seventh pipe-separated field, multiplied
                         ' by 1000 and rounded to 2 decimals.

@@ -364,11 +364,11 @@ Partial Public Class FrmMain
         End If
         ' Both PLC objects use the address read above, with rack 0 and slot 0. Only PLCEscrita is
         ' opened in this method, and only when isCLPS71200 is 1.
-        PLCEscrita = New Plc(OPT_X3, ModuloSupervisorio.IPCLP, CShort(0), CShort(0))
+        PLCEscrita = New Plc(CpuType.S71200, ModuloSupervisorio.IPCLP, 0, 0)
 
 
 
-        PLCLeitura = New Plc(OPT_X3, ModuloSupervisorio.IPCLP, CShort(0), CShort(0))
+        PLCLeitura = New Plc(CpuType.S71200, ModuloSupervisorio.IPCLP, 0, 0)
         If isCLPS71200 = 1 Then
             ' A failed open only updates LblError, and the load continues. The final connection
             ' status is checked against IsConnected at the end of this method.

@@ -7,12 +7,12 @@ Partial Public Class FrmMain
 
     Private Sub CarregaPlaca(ByVal eptStr As String)
 
-        If eptStr.Length = OPT_LOGO Then
+        If eptStr.Length = 18 Then
 
             If Mid(eptStr, 1, 1) = "2" Then
 
-                If Mid(eptStr, OPT_LOGO, 1) = "9" Or _
-                   Mid(eptStr, OPT_LOGO, 1) = "8" Then
+                If Mid(eptStr, 18, 1) = "9" Or _
+                   Mid(eptStr, 18, 1) = "8" Then
 
                     If Mid(eptStr, 2, 1) = "1" Then
                         Ck01.Checked = True
@@ -78,33 +78,33 @@ Partial Public Class FrmMain
                         Ck08.Checked = False
                     End If
 
-                    If Mid(eptStr, OPT_OCRD, 1) = "1" Then
+                    If Mid(eptStr, 10, 1) = "1" Then
                         Ck09.Checked = True
-                    ElseIf Mid(eptStr, OPT_OCRD, 1) = "0" Then
+                    ElseIf Mid(eptStr, 10, 1) = "0" Then
                         Ck09.Checked = False
                     Else
                         Ck09.Checked = False
                     End If
 
-                    If Mid(eptStr, OPT_OHT, 1) = "1" Then
+                    If Mid(eptStr, 11, 1) = "1" Then
                         Ck10.Checked = True
-                    ElseIf Mid(eptStr, OPT_OHT, 1) = "0" Then
+                    ElseIf Mid(eptStr, 11, 1) = "0" Then
                         Ck10.Checked = False
                     Else
                         Ck10.Checked = False
                     End If
 
-                    If Mid(eptStr, OPT_OHTD, 1) = "1" Then
+                    If Mid(eptStr, 12, 1) = "1" Then
                         Ck11.Checked = True
-                    ElseIf Mid(eptStr, OPT_OHTD, 1) = "0" Then
+                    ElseIf Mid(eptStr, 12, 1) = "0" Then
                         Ck11.Checked = False
                     Else
                         Ck11.Checked = False
                     End If
 
-                    If Mid(eptStr, OPT_OFD, 1) = "1" Then
+                    If Mid(eptStr, 13, 1) = "1" Then
                         Ck12.Checked = True
-                    ElseIf Mid(eptStr, OPT_OFD, 1) = "0" Then
+                    ElseIf Mid(eptStr, 13, 1) = "0" Then
                         Ck12.Checked = False
                     Else
                         Ck12.Checked = False

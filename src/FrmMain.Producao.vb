@@ -230,9 +230,9 @@ Partial Public Class FrmMain
                                 xSerial = GetProgressivoGarritix(Now, 1, CType(CbProduto.SelectedItem, CaricaCombo).Valor)
                             End If
 
-                            If xSerial.Length >= OPT_SNDL Then
+                            If xSerial.Length >= 23 Then
 
-                                xDScodigo = Mid(xSerial, OPT_EXT, 5)
+                                xDScodigo = Mid(xSerial, 17, 5)
 
 
                             Else
@@ -257,7 +257,7 @@ Partial Public Class FrmMain
 
                                     xSerial = GetProgressivo12(Now, vIdLinhaProd)
 
-                                    If xSerial.Length >= OPT_OFD Then
+                                    If xSerial.Length >= 13 Then
 
                                         ' Mid from position 9 to the end, so a 12-character serial
                                         ' leaves its last 4 characters as xDScodigo.
@@ -274,9 +274,9 @@ Partial Public Class FrmMain
 
                                 xSerial = GetProgressivo(Now, 1)
 
-                                If xSerial.Length >= OPT_BYTE Then
+                                If xSerial.Length >= 19 Then
 
-                                    xDScodigo = Mid(xSerial, OPT_OFD, 7)
+                                    xDScodigo = Mid(xSerial, 13, 7)
 
                                 Else
 
@@ -763,10 +763,10 @@ Partial Public Class FrmMain
                             RegistraLog(xTimeInicio.ToString("yyyy-MM-dd HH:mm:ss.fff"), xMs.ToString("#####0"), "Tempo envio dados para impressora", vUtente)
                         End If
 
-                        ' Once C1F8 reaches OPT_OVT rows, the oldest data row below the header is
+                        ' Once C1F8 reaches 14 rows, the oldest data row below the header is
                         ' removed and a blank row is added, so the row count stays fixed. The
                         ' newest time goes in the last row and is scrolled into view.
-                        If C1F8.Rows.Count >= OPT_OVT Then
+                        If C1F8.Rows.Count >= 14 Then
                             C1F8.RemoveItem(1)
                             C1F8.Rows.Add()
                         End If
@@ -870,7 +870,7 @@ Partial Public Class FrmMain
                             RegistraLog(xTimeInicio.ToString("yyyy-MM-dd HH:mm:ss.fff"), xMs.ToString("#####0"), "Tempo envio dados para impressora", vUtente)
                         End If
 
-                        If C1F8.Rows.Count >= OPT_OVT Then
+                        If C1F8.Rows.Count >= 14 Then
                             C1F8.RemoveItem(1)
                             C1F8.Rows.Add()
                         End If

@@ -218,7 +218,7 @@ Partial Public Class FrmMain
                 ' 0-based 15..26.
                 ean13tag = Mid(codigobarra, posicaotag + 6, posicaoIndex - posicaotag - 5)
                 ' Validação - sem dígito EAN-13 deve possuir 12 dígitos (sem o tamanho "13")
-                If ean13tag.Length <> OPT_OHTD Then
+                If ean13tag.Length <> 12 Then
                     MsgBox($"O código de barras formado {ean13tag} deve possuir 12 dígitos para cálculo do dígito verificador, mas possui {ean13tag.Length.ToString}. Para prosseguir, corrija o cadastro da etiqueta e/ou produto no módulo CADASTRO do CALVETO CODE.", MsgBoxStyle.Exclamation, "Calcular dígito EAN-13")
                     serv.Logging(Serv.LogNivel.ERRO, $"CriaZPLFromC1F2: tamanho inválido de EAN 13 para o código [{ean13tag}]", "")
                     Throw New FormatException("EAN-13: " & ean13tag)
@@ -334,9 +334,9 @@ Partial Public Class FrmMain
             ' even-position digits (0+6+8+3+3+3)*3 = 69. The sum is 89, 10 - 9 = 1, and the full
             ' code is 4006381333931. A sum that is a multiple of 10 gives 10, which the next check
             ' turns into 0.
-            checksum = OPT_OCRD - (sum Mod OPT_OCRD)
+            checksum = 10 - (sum Mod 10)
 
-            If checksum = OPT_OCRD Then
+            If checksum = 10 Then
                 checksum = 0
             End If
 
