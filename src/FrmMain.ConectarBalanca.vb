@@ -11,7 +11,6 @@ Imports System.Threading
 
 Imports ADODB
 
-Imports S7.Net.Types
 
 Partial Public Class FrmMain
     Inherits System.Windows.Forms.Form

@@ -4,14 +4,11 @@ Imports EasyModbus
 Imports C1.Win.C1FlexGrid
 Imports System.ServiceProcess
 
-Imports LeituraBalanca.Leitura
 
 Imports System.Data.SqlClient
 Imports System.Net.Mail
-Imports S7.Net.Types
 Imports XProtocol
 
-Imports S7.Net.Conversion
 Imports System.Reflection.Emit
 Imports ADODB
 Imports System.Data.SqlClient.SqlConnection

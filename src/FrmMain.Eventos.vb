@@ -2,7 +2,6 @@ Imports System.Threading
 Imports System.IO.Ports
 Imports ADODB
 Imports EasyModbus
-Imports S7.Net.Types
 Imports System.Text
 
 

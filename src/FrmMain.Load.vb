@@ -6,7 +6,6 @@ Imports ADODB
 Imports System.Net.Sockets
 Imports ZenveVan.ModuloSupervisorio
 Imports S7.Net
-Imports S7.Net.Types
 Imports EasyModbus.ModbusClient
 Imports ZenveVan.Serv
 

@@ -6,7 +6,6 @@ Partial Public Class FrmMain
   ''' printing. It returns False only if the final block throws.
   ''' </summary>
   Private Function CarregaDadosParaMecalux(eptIdProducao As Long, eptQuant As Integer, eptTipo As String) As Boolean
-    Dim vconta As Integer
     Dim xsql As String = ""
     Dim xcon As ADODB.Connection
 
@@ -201,7 +200,6 @@ Partial Public Class FrmMain
   ''' missing.
   ''' </summary>
   Private Function ConfereRGMecalux(eptCodigoLido As String) As String
-    Dim vconta As Integer
     Dim xsql As String = ""
     Dim xcon As New ADODB.Connection
     Try

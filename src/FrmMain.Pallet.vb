@@ -4,8 +4,6 @@ Imports ADODB
 Imports System.Net.Mail
 Imports System.Security.Cryptography
 Imports System.Text
-Imports ADODB.CommandTypeEnum
-Imports ADODB.ParameterDirectionEnum
 Imports System.Data.OleDb
 Imports ZenveVan.ModuloSupervisorio
 Imports System.Net

@@ -8,7 +8,6 @@ Imports Conversor
 Imports C1.Win.C1FlexGrid
 Imports System.Drawing.Printing
 Imports System.Drawing
-Imports HMI.Forms
 #End Region
 
 Partial Public Class FrmMain

@@ -434,8 +434,6 @@ Partial Public Class FrmMain
 
         Dim mydbAdmin As ADODB.Connection
 
-        Dim vQtPallet As Long
-
         Dim mySQL As String
 
         Dim myrs As ADODB.Recordset

@@ -1,5 +1,4 @@
 Imports S7.Net
-Imports S7.Net.Types
 Imports EasyModbus
 Imports System.IO.Ports
 Imports System.ServiceProcess
