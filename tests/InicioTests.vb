@@ -2,7 +2,7 @@ Imports ZenveVan
 Imports System.Net
 Imports System.Net.Sockets
 
-''' <summary>Start (J1-J6, FrmIngresso_Load) and a station's load and selections (J8, J10-J13).</summary>
+''' <summary>Start (FrmIngresso_Load) and a station's load and selections.</summary>
 Public Class InicioTests
     Private Const Chave As String = "<ENCRYPTION_KEY>"
 
@@ -59,7 +59,7 @@ Public Class InicioTests
         Next
     End Sub
 
-    ' J1: a missing database, then a wrong password: the error and FrmDadosServer each time; once corrected there, it connects.
+    ' A missing database, then a wrong password: the error and FrmDadosServer each time; once corrected there, it connects.
     <Fact>
     Public Sub ConexaoFalhaAbreDadosServerAteConectar()
         Conexao("zv_inicio_nada")
@@ -75,7 +75,7 @@ Public Class InicioTests
         Assert.Equal(senha, New Encryption64().Decrypt(LeggeStr("Conexoes", "PasswordMySQL"), Chave))
     End Sub
 
-    ' J2-J5: settings, a finished order archived, one ribbon button per OpcoesForm row of the terminal, a click opens its station once.
+    ' Settings, a finished order archived, one ribbon button per OpcoesForm row of the terminal, a click opens its station once.
     <Fact>
     Public Sub IngressoArquivaMontaRibbonEAbreEstacao()
         Conexao()
@@ -130,7 +130,7 @@ Public Class InicioTests
         End Try
     End Sub
 
-    ' J6: Modbus TCP registers; the peer answers register 8000 (inputs) and 9000 (outputs) and takes the FC16 writes.
+    ' Modbus TCP registers; the peer answers register 8000 (inputs) and 9000 (outputs) and takes the FC16 writes.
     ' When the controller closes the connection, the reader thread ends and the next poll says "CLP Desconectado".
     <Fact>
     Public Sub ClpModbusEncheTxtInTxtOutEEntradas()
@@ -163,7 +163,7 @@ Public Class InicioTests
         Assert.Equal(New Byte() {&H23, &H28, 0, 1, 2, 1, 1}, w.Skip(2))
     End Sub
 
-    ' J8, J10: the station's OpcoesForm row, printers, scale and readers (devices on a listener here) and its lists.
+    ' The station's OpcoesForm row, printers, scale and readers (devices on a listener here) and its lists.
     <Fact>
     Public Sub EstacaoCarregaConfiguracaoEListas()
         Dim dev As New TcpListener(IPAddress.Loopback, 0)
@@ -190,7 +190,7 @@ Public Class InicioTests
         Fecha(f) : dev.Stop()
     End Sub
 
-    ' J8: a null conferir_peso is weight checking off; the rest of the row still loads.
+    ' A null conferir_peso is weight checking off; the rest of the row still loads.
     <Fact>
     Public Sub EstacaoComConferirPesoNuloCarrega()
         Sql("insert into OpcoesForm (idOpcoesForm,Texto,IdLinhaProd,SaidaRejeito,conferir_peso) values (7202,'Sem Peso',72,2,null)")
@@ -200,7 +200,7 @@ Public Class InicioTests
         Fecha(f)
     End Sub
 
-    ' J11, J12 (IsConverteZPL=1): the order brings its layout and product, locks both and fills C1F2 and the decoded template.
+    ' With IsConverteZPL=1, the order brings its layout and product, locks both and fills C1F2 and the decoded template.
     <Fact>
     Public Sub OrdemSelecionadaTrazLayoutProdutoECampos()
         Const zpl = "^XA^FD@D@^FS^FD@T@^FS^XZ"
@@ -222,7 +222,7 @@ Public Class InicioTests
         Fecha(f)
     End Sub
 
-    ' J11 (issue 28): an order without a date, listed by "see all orders" (Button5, read on the next reload), still fills every field.
+    ' An order without a date, listed by "see all orders" (Button5, read on the next reload), still fills every field.
     <Fact>
     Public Sub OrdemSemDataPreencheOsCampos()
         Sql("insert into OpcoesForm (idOpcoesForm,IdLinhaProd) values (7501,75)",
@@ -238,7 +238,7 @@ Public Class InicioTests
         Fecha(f)
     End Sub
 
-    ' J12, J13: a layout chosen by hand loads its fields in order and its template; a product without its own label fills them.
+    ' A layout chosen by hand loads its fields in order and its template; a product without its own label fills them.
     <Fact>
     Public Sub LayoutEProdutoEscolhidosEnchemC1F2()
         Const zpl = "^XA^FD@N@^FS^FD@M@^FS^FD@V@^FS^XZ"
@@ -257,7 +257,7 @@ Public Class InicioTests
         Fecha(f)
     End Sub
 
-    ' J12 (issue 28): with IsConverteZPL=1, a template stored as plain text cannot be decoded: the station shows the error.
+    ' With IsConverteZPL=1, a template stored as plain text cannot be decoded: the station shows the error.
     <Fact>
     Public Sub LayoutQueNaoDecodificaMostraOErro()
         Sql("insert into OpcoesForm (idOpcoesForm,IdLinhaProd) values (7601,76)", "insert into etiquetas (idEtiquetas,nome,CodZPL) values (7601,'Layout 7601','^XA^XZ')")

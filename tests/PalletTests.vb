@@ -2,7 +2,7 @@ Imports ZenveVan
 Imports System.Net
 Imports System.Net.Sockets
 
-''' <summary>Pallets (J37-J40, J17) and checking (J42-J47) through a FrmMain station on line 40.</summary>
+''' <summary>Pallets and checking through a FrmMain station on line 40.</summary>
 Public Class PalletTests
     Private Impressora As New TcpListener(IPAddress.Loopback, 0)
 
@@ -113,7 +113,7 @@ Public Class PalletTests
         Fecha(f)
     End Sub
 
-    ' J38: while stopped, a pallet row lists its labels; each row change leaves no connection open.
+    ' While stopped, a pallet row lists its labels; each row change leaves no connection open.
     <Fact>
     Public Sub LinhaDoPalletListaOsRGsSemDeixarConexoes()
         Ordem(440)
@@ -162,7 +162,7 @@ Public Class PalletTests
         Sql("update OrdemProd set idStatusOP = 3 where idOrdemProd = 430", "update Producao set Conferido = 0 where IdOrdemProd = 430")
         f.TxtSerialBarcode.Text = "4300000000000000001" & vbCrLf
         Assert.Equal("OP FECHADA", Rejeito("4300000000000000001"))
-        ' Closed while the reader is still connected: only the reader's thread ends (issue 15).
+        ' Closed while the reader is still connected: only the reader's thread ends.
         Dim leitura As Threading.Thread = Campo(f, "telnetThread2")
         Fecha(f)
         Assert.True(Espera(Function() Not leitura.IsAlive))

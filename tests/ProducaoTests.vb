@@ -2,7 +2,7 @@ Imports ZenveVan
 Imports System.Net
 Imports System.Net.Sockets
 
-' Production on station 7 (J15-J33): devices played on 127.0.0.1, the operator's steps through the form.
+' Production on station 7: devices played on 127.0.0.1, the operator's steps through the form.
 Public Class ProducaoTests
     Private imp As Impressora
 
@@ -103,7 +103,7 @@ Public Class ProducaoTests
                 Envia(s, "  1250 g" & vbCrLf)
                 Assert.True(Espera(Function() imp.Etiquetas = 2), imp.Recebido)
             End Using
-            ' Issue 29: the scale closing its connection ends the reader thread.
+            ' The scale closing its connection ends the reader thread.
             Assert.True(Espera(Function() Not CType(Campo(f, "telnetThread"), Threading.Thread).IsAlive))
             Dim serial As String = Valor("select Etiqueta from Producao where IdOrdemProd=5 and PesoBalanca=1.25 and idTerminal=7")
             Assert.Equal(Format(Now, "yyMMdd") & "0100001", serial)
@@ -260,7 +260,7 @@ Public Class ProducaoTests
         End Try
     End Sub
 
-    ' J18: a poll of the empty queue while stopped leaves no connection open.
+    ' A poll of the empty queue while stopped leaves no connection open.
     <Fact>
     Public Sub FilaVaziaNaoDeixaConexoesAbertas()
         Estacao("Manual")
@@ -324,7 +324,7 @@ Public Class ProducaoTests
         End Try
     End Sub
 
-    ' Issues 14 and 16: from the station's first label on, the weight in the barcode is queued and checked when the reader reads it back.
+    ' From the station's first label on, the weight in the barcode is queued and checked when the reader reads it back.
     <Fact>
     Public Sub PesoNoCodigoDeBarrasVaiParaAFilaEConfereALeitura()
         Dim bal = Escuta()
@@ -359,7 +359,7 @@ Public Class ProducaoTests
         End Try
     End Sub
 
-    ' Issue 29: the IP reader answers a no-op and DO BINARY, keeps the text around them, and its thread ends when the reader closes.
+    ' The IP reader answers a no-op and DO BINARY, keeps the text around them, and its thread ends when the reader closes.
     <Fact>
     Public Sub LeitorIPRespondeTelnetEParaQuandoFecha()
         Dim l = Escuta()
@@ -382,7 +382,7 @@ Public Class ProducaoTests
         End Try
     End Sub
 
-    ' Issue 18: the bag scale's last frame divided by DivisorBag is the bag's weight in kg; input 6 records it.
+    ' The bag scale's last frame divided by DivisorBag is the bag's weight in kg; input 6 records it.
     <Fact>
     Public Sub BalancaBigBagPesaPeloDivisor()
         Estacao("Entrada", 9, "Big-Bag", 1)
@@ -398,7 +398,7 @@ Public Class ProducaoTests
         End Try
     End Sub
 
-    ' Issue 23: BtProduzir records the bag in C1Peso, one unit a click, checked against the product; stopped, it only warns.
+    ' BtProduzir records the bag in C1Peso, one unit a click, checked against the product; stopped, it only warns.
     <Fact>
     Public Sub BotaoProduzirRegistraOBag()
         Estacao("Entrada", 9, "Big-Bag", 1)
@@ -428,7 +428,7 @@ Public Class ProducaoTests
         End Try
     End Sub
 
-    ' Issue 28: the layout, edited to ask for an EAN-13 digit with no barcode, fails to build: the error shows, the last label is not sent again.
+    ' The layout, edited to ask for an EAN-13 digit with no barcode, fails to build: the error shows, the last label is not sent again.
     <Fact>
     Public Sub EtiquetaQueFalhaNaoReenviaAAnterior()
         Estacao("Manual")
@@ -450,7 +450,7 @@ Public Class ProducaoTests
         End Try
     End Sub
 
-    ' Issue 28: with the database gone when the unit is recorded, CarregaDados shows the error and returns 0.
+    ' With the database gone when the unit is recorded, CarregaDados shows the error and returns 0.
     <Fact>
     Public Sub RegistroSemBancoMostraOErro()
         Estacao("Manual")

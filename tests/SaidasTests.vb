@@ -3,7 +3,7 @@ Imports System.Net.Sockets
 Imports ZenveVan
 
 ''' <summary>
-''' Outputs, PLC, scale UDP, Mecalux export and the UDP listener (issue 10 groups 6-8), run through station 61
+''' Outputs, PLC, scale UDP, Mecalux export and the UDP listener, run through station 61
 ''' (order, product and layout 61, printer 61 on a TcpListener), and the rules of ModuloSupervisorio they rest on.
 ''' </summary>
 Public Class SaidasTests
@@ -78,7 +78,7 @@ Public Class SaidasTests
     End Function
 
     <Fact>
-    Public Sub J51_AcionarEApagarSaidaPeloPainel()
+    Public Sub AcionarEApagarSaidaPeloPainel()
         Dim f = Estacao("", Nothing)
         Try
             f.NumericUpDown1.Value = 3
@@ -96,7 +96,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J45_RejeitoPulsaSaidaEBitM201()
+    Public Sub RejeitoPulsaSaidaEBitM201()
         IO.File.Delete(PLC)
         Dim f = Estacao("", Nothing, "TempoPulsoCLP", "300")
         Try
@@ -110,7 +110,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J30_J48_BitDB10DoCLPImprimePulsaSaidaCEDepoisReimprime()
+    Public Sub BitDB10DoCLPImprimePulsaSaidaCEDepoisReimprime()
         IO.File.Delete(PLC)
         Dim p = Impressora()
         Dim f = Estacao("Entrada CLP", p, "IsSinalImpressao_61", "1", "AtrasoSaida03_61", "0", "TempoSaida03_61", "1000")
@@ -170,7 +170,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J22_SerialIlegivelImprimeErroDeComunicacao()
+    Public Sub SerialIlegivelImprimeErroDeComunicacao()
         IO.File.Delete(PLC)
         Dim p = Impressora()
         Dim f = Estacao("Entrada CLP", p, "ZPLForaPeso", "^XA^FD@forapeso@^FS^XZ")
@@ -186,7 +186,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J46_LimparFilaZeraOGridEPulsaM203()
+    Public Sub LimparFilaZeraOGridEPulsaM203()
         IO.File.Delete(PLC)
         Dim f = Estacao("", Nothing)
         Try
@@ -200,7 +200,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J49_AplicadorPulsaSaidaDNaDescidaEGuardaOsTempos()
+    Public Sub AplicadorPulsaSaidaDNaDescidaEGuardaOsTempos()
         Dim f = Estacao("", Nothing, "TipoSaidaAplicador_61", "0", "AtrasoSaida04_61", "0", "TempoSaida04_61", "1000")
         Try
             f.BtRejeito.Checked = True
@@ -217,7 +217,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J36_ConsoleDaImpressoraMostraRespostaEEnviaZPL()
+    Public Sub ConsoleDaImpressoraMostraRespostaEEnviaZPL()
         Dim p = Impressora()
         Dim f = Estacao("", p)
         Try
@@ -240,9 +240,9 @@ Public Class SaidasTests
         End Try
     End Sub
 
-    ' Issue 29: the printer closing the console's connection ends its reader thread.
+    ' The printer closing the console's connection ends its reader thread.
     <Fact>
-    Public Sub J36_ConsoleDaImpressoraParaQuandoElaFecha()
+    Public Sub ConsoleDaImpressoraParaQuandoElaFecha()
         Dim p = Impressora()
         Dim f = Estacao("", p)
         Try
@@ -260,7 +260,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J31_SensoresDasLinhasNoModbusImprimemEPulsamReset()
+    Public Sub SensoresDasLinhasNoModbusImprimemEPulsamReset()
         Dim p = Impressora()
         Dim m As New TcpListener(IPAddress.Loopback, 0)
         m.Start()
@@ -268,7 +268,7 @@ Public Class SaidasTests
         t.Start()
         Dim f = Estacao("Manual", p, "CLPS71200", "0", "PortaCLP", CType(m.LocalEndpoint, IPEndPoint).Port.ToString)
         Try
-            ' Issue 17: the Entradas/Saídas tab shown, and input 3 while stopped turns the cross-thread checks on.
+            ' The Entradas/Saídas tab shown, and input 3 while stopped turns the cross-thread checks on.
             f.TabControl1.SelectedTab = f.TabPage3
             f.Ck03.Checked = True
             For linha = 0 To 1
@@ -293,7 +293,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J14_FormatoDoProdutoVaiPorUDPParaABalanca()
+    Public Sub FormatoDoProdutoVaiPorUDPParaABalanca()
         Using u As New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
             u.Client.ReceiveTimeout = 5000
             Dim f = Estacao("", Nothing, "IsEnviarDadosBalancaUDP_61", "1", "PortaEnvioParaBalancaUDP_61", CType(u.Client.LocalEndPoint, IPEndPoint).Port.ToString)
@@ -307,7 +307,7 @@ Public Class SaidasTests
     End Sub
 
     <Fact>
-    Public Sub J54_MecaluxGravaXMLRegistraEImprimeEtiqueta()
+    Public Sub MecaluxGravaXMLRegistraEImprimeEtiqueta()
         Dim pasta = IO.Path.Combine(IO.Path.GetTempPath, "zv_mecalux_61")
         If IO.Directory.Exists(pasta) Then IO.Directory.Delete(pasta, True)
         IO.Directory.CreateDirectory(pasta)
@@ -333,7 +333,7 @@ Public Class SaidasTests
 
     ' Each unit gets its own label, also right after another; an ASN file that cannot be written is shown, and the label keeps its serial.
     <Fact>
-    Public Sub J54_MecaluxEtiquetaCadaUnidadeEMostraFalhaDoArquivo()
+    Public Sub MecaluxEtiquetaCadaUnidadeEMostraFalhaDoArquivo()
         Dim pasta = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, "zv_mecalux_62")).FullName
         Dim p = Impressora()
         Dim f = Estacao("", p, "PastaExportacao", pasta, "ZPLEtiquetaPallet", "^XA^FD999999999999999999^FS^XZ", "XMLPalletInCompleto", "<ASN/>")

@@ -1,6 +1,6 @@
 Imports System.Text
 
-Module ModuoPrinter
+Module ModuloPrinter
 
     Public vPrinterLacre1 As String
     Public vPrinterLacre2 As String
