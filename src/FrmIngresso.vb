@@ -53,7 +53,7 @@ Public Class FrmIngresso
                 serverStream = clientSocket.GetStream()
                 ' New Byte(n) {} allocates n + 1 elements. Bytes that are not received stay 0.
                 inStream = New Byte(clientSocket.ReceiveBufferSize) {}
-                Dim lidos As Integer = serverStream.Read(inStream, 0, CInt(clientSocket.ReceiveBufferSize))
+                Dim lidos As Integer = serverStream.Read(inStream, 0, clientSocket.ReceiveBufferSize)
                 If lidos = 0 Then Exit Do
 
                 Dim inicio As Integer = 0
@@ -153,7 +153,7 @@ Public Class FrmIngresso
             Dim eptData As Byte()
             eptData = GetBytesPortas()
             Dim Buffer() As Byte
-            Buffer = Me.CreateReadHeader(CUShort(8), CByte(1), CUShort(vAddressSaidaCLP), CUShort(1), 4)
+            Buffer = Me.CreateReadHeader(8, 1, CUShort(vAddressSaidaCLP), 1, 4)
             serverStream.Write(Buffer, 0, Buffer.Length)
         End If
     End Sub
@@ -175,10 +175,10 @@ Public Class FrmIngresso
             '[4] = quantidade de elementos, lsb
             '[5] = quantidade de elementos, msb
             Try
-                buffer = Me.WriteMultipleRegister(CUShort(8), CByte(1), CUShort(vAddressSaidaCLP), eptData)
+                buffer = Me.WriteMultipleRegister(8, 1, CUShort(vAddressSaidaCLP), eptData)
                 serverStream.Write(buffer, 0, buffer.Length)
 
-                buffer = Me.CreateReadHeader(CUShort(4), CByte(1), CUShort(vAddressEntradaCLP), CUShort(1), 4)
+                buffer = Me.CreateReadHeader(4, 1, CUShort(vAddressEntradaCLP), 1, 4)
                 serverStream.Write(buffer, 0, buffer.Length)
             Catch ex As IO.IOException
                 ' The controller has dropped the link: Connected is now False, so the next tick reports it.
@@ -198,7 +198,7 @@ Public Class FrmIngresso
         Dim data(5 + 6) As Byte
 
         'taking the class variable Id and split it in 2 bytes
-        Dim local() As Byte = BitConverter.GetBytes(CShort(CUInt(id)))
+        Dim local() As Byte = BitConverter.GetBytes(CShort(id))
         'reversing the bytes for transfer
         data(0) = local(1)
         ' Reversing BitConverter's little-endian output puts the transaction id in network order.
@@ -237,7 +237,7 @@ Public Class FrmIngresso
         '[5] = quantidade de elementos, msb
         '[6] = 2 * quantidade de dados
 
-        Dim local() As Byte = BitConverter.GetBytes(CShort(CUInt(id)))
+        Dim local() As Byte = BitConverter.GetBytes(CShort(id))
         data(0) = local(1)
         data(1) = local(0)
         ' The length counts every byte after itself: unit, function, address (2), count (2), byte

@@ -71,7 +71,7 @@ Module ModuloXML
         ' percent is width over height, so 1 or less means tall or square. Example: 800x1000 with
         ' maxWidth 400 gives 0.8, so width 400 and height 500; in that branch only the width is
         ' bounded. 1000x800 with maxHeight 400 gives 1.25, so height 400 and width 500.
-        Dim percent As Double = Double.Parse(objImageOriginal.Width) / Double.Parse(objImageOriginal.Height)
+        Dim percent As Double = objImageOriginal.Width / objImageOriginal.Height
 
         ' Verifica se os valores da largura e altura são maiores do que os suportados pelo banco
         ' Se a altura for menor ou igual a 100 e ao mesmo tempo o percentual for menor ou igual a um (que quer dizer que a figura não é maior que sua altura)
@@ -151,7 +151,7 @@ Module ModuloXML
         Height = objImageOriginal.Height
         ' percent is height over width, the inverse of ResizeImage, so 1 or less means wide or
         ' square. An image within both limits keeps its size.
-        Dim percent As Double = Double.Parse(objImageOriginal.Height) / Double.Parse(objImageOriginal.Width)
+        Dim percent As Double = objImageOriginal.Height / objImageOriginal.Width
 
         ' Verifica se os valores da largura e altura são maiores do que os suportados pelo banco
         ' Se a altura for menor ou igual a 100 e ao mesmo tempo o percentual for menor ou igual a um (que quer dizer que a figura não é maior que sua altura)

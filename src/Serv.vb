@@ -67,7 +67,7 @@ Public Class Serv
     Protected Function BuscarConfiguracaoNivel() As LogNivel
         Try
             Dim xml As XElement = XElement.Load(LocalPasta + "\LogDalnovio.xml")
-            Dim nivel As String = Convert.ToString(xml.Element("Nivel").Value)
+            Dim nivel As String = xml.Element("Nivel").Value
             ' The parse ignores case and also accepts a number such as "4". Any failure rewrites
             ' the whole file with defaults and returns INFO, even when only Nivel was bad.
             Return [Enum].Parse(GetType(LogNivel), nivel, True)
@@ -219,8 +219,7 @@ Public Class Serv
             End If
         Next
 
-        Dim result As String = StringBuilder.ToString
-        Return result
+        Return StringBuilder.ToString
     End Function
 #End Region
 
@@ -305,8 +304,7 @@ Public Class Serv
 
 
         If IsDBNull(xString) Then
-            Dim strVazio As String = ""
-            Return (strVazio)
+            Return ""
         Else
             nTamanho = Len(x)
             strRetorno = ""
