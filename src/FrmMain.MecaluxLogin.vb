@@ -21,7 +21,7 @@ Partial Public Class FrmMain
     Dim xCodigoLetto As String = ""
     rst = New ADODB.Recordset
     xsql = "select LoteProd,VencProd,Xcodigo,xLinhaMecalux,idProduto,Etiqueta from producao where idproducao = " & Str(eptIdProducao)
-    rst.Open(xsql, xcon, 1, -1)
+    rst.Open(xsql, xcon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
     If rst.RecordCount > 0 Then
       xCodigoLetto = xCodigoLetto & IIf(IsDBNull(rst.Fields("xCodigo").Value), "", rst.Fields("xCodigo").Value) & "|"
       xCodigoLetto = xCodigoLetto & IIf(IsDBNull(rst.Fields("LoteProd").Value), "", rst.Fields("LoteProd").Value) & "|"
@@ -42,7 +42,7 @@ Partial Public Class FrmMain
     xcon.Execute(xsql)
     rst = New ADODB.Recordset
     xsql = "select Descricao,Descricao2,Codigo from produtos where idProduto = " & Str(idProduto)
-    rst.Open(xsql, xcon, 1, -1)
+    rst.Open(xsql, xcon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
     If rst.RecordCount > 0 Then
       vCodigoPLM = IIf(IsDBNull(rst.Fields("Codigo").Value), "", rst.Fields("Codigo").Value)
       vDesc1PLM = IIf(IsDBNull(rst.Fields("Descricao").Value), "", rst.Fields("Descricao").Value)
@@ -134,7 +134,7 @@ Partial Public Class FrmMain
       Dim rst As ADODB.Recordset
       rst = New ADODB.Recordset
       xsql = "select idMecaLux from MecaLux where idMecaLux = LAST_INSERT_ID()"
-      rst.Open(xsql, xcon, 1, -1)
+      rst.Open(xsql, xcon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
       Dim idMecalux As Long = rst.Fields("idMecaLux").Value
       rst.Close()
       rst = Nothing
@@ -207,7 +207,7 @@ Partial Public Class FrmMain
       Dim rst As ADODB.Recordset
       rst = New ADODB.Recordset
       xsql = "select idProduto from ordemprod where idordemprod = " & Str(vOrdemSel)
-      rst.Open(xsql, xcon, 1, -1)
+      rst.Open(xsql, xcon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
       Dim xidProdutoOP As Long
       If rst.RecordCount > 0 Then
         xidProdutoOP = IIf(IsDBNull(rst.Fields("idProduto").Value), 0, rst.Fields("idProduto").Value)
@@ -218,7 +218,7 @@ Partial Public Class FrmMain
       rst = Nothing
       rst = New ADODB.Recordset
       xsql = "select Etiqueta,IdProduto from Producao where Etiqueta = '" & DoubleApice(eptCodigoLido) & "'"
-      rst.Open(xsql, xcon, 1, -1)
+      rst.Open(xsql, xcon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
       Dim xidProdutoCodigoLido As Long
       If rst.RecordCount > 0 Then
         xidProdutoCodigoLido = IIf(IsDBNull(rst.Fields("idProduto").Value), 0, rst.Fields("idProduto").Value)
@@ -371,7 +371,7 @@ Partial Public Class FrmMain
       xcon = ConectarDB()
       Dim rst As New ADODB.Recordset
       xsql = "SELECT startproducao.idStartProducao,startproducao.IdOrdemProd,startproducao.Usuario FROM startproducao inner join OrdemProd on startproducao.idordemprod = ordemprod.idOrdemProd where statusExecucao = 1 and idLinhaProd = " & Str(vIdLinhaProd) & " and OrdemProd.idStatusOp >= 1 and OrdemProd.idStatusOP <=2 and OrdemProd.DataOP <= '" & Format(Now, "yyyy-MM-dd") & " 23:59:59' order by startproducao.datahora limit 1"
-      rst.Open(xsql, xcon, 1, -1)
+      rst.Open(xsql, xcon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
       Dim xIdOrdemProd As Long
       Dim xUser As String
       If rst.RecordCount > 0 Then
@@ -396,7 +396,7 @@ Partial Public Class FrmMain
         CarregaProdutos()
         rst = New ADODB.Recordset
         xsql = "select * from usuarios where usuario = '" & DoubleApice(xUser) & "'"
-        rst.Open(xsql, xcon, 1, -1)
+        rst.Open(xsql, xcon, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
         If rst.RecordCount > 0 Then
           EntraUsuario(xUser, rst)
         End If

@@ -120,8 +120,7 @@ Partial Public Class FrmMain
         TxtSerial.Text = xStringaPlaca
         ' The CRLF pairs go first, then any lone CR, so "ABC" + CRLF gives "ABC". A lone LF is
         ' left in the string.
-        Dim xxx As String = xStringaPlaca.Replace(vbCrLf, "").Replace(vbCr, "")
-        CarregaPlaca(xxx)
+        CarregaPlaca(xStringaPlaca.Replace(vbCrLf, "").Replace(vbCr, ""))
     End Sub
     ''' <summary>
     ''' Runs on a thread-pool thread, not the UI thread, so it only stores the reading and touches

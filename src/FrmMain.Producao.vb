@@ -22,7 +22,7 @@ Partial Public Class FrmMain
 
         Dim xt As TimeSpan
         Dim xt1 As DateTime
-        Dim xLoteFifo As Long
+        Dim xIdProducao As Long
         Dim sFormato As String = ""
         Dim xValidade As Integer
         Dim xDadosAgrupar As String
@@ -51,7 +51,7 @@ Partial Public Class FrmMain
                     Dim sSql As String
 
                     cnn = ConectarDB()
-                    Dim rs1 As Integer
+                    Dim vIdStatusOp As Integer
                     ' CLng turns the selected order id into a number before it is put into the SQL
                     ' text.
                     sSql = "select idStatusOp from OrdemProd where idOrdemProd = " & CLng(CType(CbOrdemProd.SelectedItem, CaricaCombo).Valor)
@@ -59,10 +59,10 @@ Partial Public Class FrmMain
 
                     If RS.RecordCount > 0 Then
 
-                        rs1 = IIf(IsDBNull(RS("idStatusOP").Value), 0, RS("idStatusOP").Value)
+                        vIdStatusOp = IIf(IsDBNull(RS("idStatusOP").Value), 0, RS("idStatusOP").Value)
 
                     Else
-                        rs1 = 0
+                        vIdStatusOp = 0
 
                     End If
 
@@ -71,7 +71,7 @@ Partial Public Class FrmMain
                     cnn.Close()
                     cnn = Nothing
 
-                    If rs1 = 3 Then
+                    If vIdStatusOp = 3 Then
 
                         BtStart_Click(Nothing, Nothing)
                         BtFinOP_Click(Nothing, Nothing)
@@ -217,7 +217,7 @@ Partial Public Class FrmMain
                     ' serial request then fails.
                     xProd += 1
                     ' With apenasImpressao = True, no serial is requested and nothing is loaded.
-                    ' xSerial stays "00000", xDScodigo stays empty, and xLoteFifo stays 0 for the
+                    ' xSerial stays "00000", xDScodigo stays empty, and xIdProducao stays 0 for the
                     ' rest of the label.
                     If apenasImpressao = False Then
                         ' The serial source depends on the line flags. Each branch keeps the
@@ -308,22 +308,22 @@ Partial Public Class FrmMain
                         ' CarregaDados gets the weight in the same unit the limit check used: the
                         ' raw reading with the serial bag, or the reading divided by 1000
                         ' otherwise. The fourth argument is 0 when vIsConfereRG = 1 and 1
-                        ' otherwise. The returned xLoteFifo feeds the ZPL and the Mecalux data.
+                        ' otherwise. The returned xIdProducao feeds the ZPL and the Mecalux data.
                         If vIsPortaSerialBag = 1 Then
 
                             If vIsConfereRG = 1 Then
-                                xLoteFifo = CarregaDados(xSerial, 0, CbEtiqueta.Text, 0, 1, xIdOrdemProdSel, C1Peso.Value, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
+                                xIdProducao = CarregaDados(xSerial, 0, CbEtiqueta.Text, 0, 1, xIdOrdemProdSel, C1Peso.Value, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
                             Else
-                                xLoteFifo = CarregaDados(xSerial, 0, CbEtiqueta.Text, 1, 1, xIdOrdemProdSel, C1Peso.Value, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
+                                xIdProducao = CarregaDados(xSerial, 0, CbEtiqueta.Text, 1, 1, xIdOrdemProdSel, C1Peso.Value, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
                             End If
 
                             TxtSerialBag.Text = ""
                             TextBox3.Text = ""
                         Else
                             If vIsConfereRG = 1 Then
-                                xLoteFifo = CarregaDados(xSerial, 0, CbEtiqueta.Text, 0, 1, xIdOrdemProdSel, C1Peso.Value / 1000, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
+                                xIdProducao = CarregaDados(xSerial, 0, CbEtiqueta.Text, 0, 1, xIdOrdemProdSel, C1Peso.Value / 1000, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
                             Else
-                                xLoteFifo = CarregaDados(xSerial, 0, CbEtiqueta.Text, 1, 1, xIdOrdemProdSel, C1Peso.Value / 1000, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
+                                xIdProducao = CarregaDados(xSerial, 0, CbEtiqueta.Text, 1, 1, xIdOrdemProdSel, C1Peso.Value / 1000, "", CType(CbProduto.SelectedItem, CaricaCombo).Valor)
                             End If
 
                         End If
@@ -679,7 +679,7 @@ Partial Public Class FrmMain
 
                     ' The ZPL is built only after every grid field is filled, and xyCodigoZPLNew
                     ' holds the result used below.
-                    CriaZPLFromC1f2(xLoteFifo)
+                    CriaZPLFromC1f2(xIdProducao)
 
                     ' A manual printer set to "_IP" prints by IP, "_NOPRINT" prints nothing, and
                     ' any other name prints by name. vPrinterSoloPallet other than 0 stops manual
@@ -727,7 +727,7 @@ Partial Public Class FrmMain
 
                             If apenasImpressao = False Then
 
-                                CarregaDadosParaMecalux(xLoteFifo, 1, "BIN")
+                                CarregaDadosParaMecalux(xIdProducao, 1, "BIN")
 
                             End If
 
@@ -843,9 +843,9 @@ Partial Public Class FrmMain
 
                             If apenasImpressao = False Then
 
-                                ' This branch never calls CarregaDados, so xLoteFifo here is the
+                                ' This branch never calls CarregaDados, so xIdProducao here is the
                                 ' local default 0.
-                                CarregaDadosParaMecalux(xLoteFifo, 1, "BIN")
+                                CarregaDadosParaMecalux(xIdProducao, 1, "BIN")
 
                             End If
 

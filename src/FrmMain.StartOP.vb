@@ -20,7 +20,7 @@ Partial Public Class FrmMain
                 Dim myrs As New ADODB.Recordset
                 mySQL = "select idEtiquetas,PesoTolMin,PesoTolMax,prefixogs1,FormatoBalanca from produtos where idProduto = " & CLng(CType(CbProduto.SelectedItem, CaricaCombo).Valor)
 
-                myrs.Open(mySQL, mydbAdmin, 1, -1)
+                myrs.Open(mySQL, mydbAdmin, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
 
                 Dim vEtiq As Integer
                 Dim vFormatoBalanca As String
@@ -167,7 +167,7 @@ Partial Public Class FrmMain
             Dim vTag As Integer
             mySQL = "select semaforo from OrdemProd where idOrdemProd = " & CLng(CType(CbOrdemProd.SelectedItem, CaricaCombo).Valor)
 
-            myrss.Open(mySQL, mydbAdmin, 1, -1)
+            myrss.Open(mySQL, mydbAdmin, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
 
             If myrss.RecordCount > 0 Then
 
@@ -191,7 +191,7 @@ Partial Public Class FrmMain
                     ' (6) continues with the other terminal's tag still stored in Semaforo.
                     If vUtente.ToUpper = "ADMIN" Then
                         Dim ret As Integer = MsgBox("Ordem de Producao aberta por outro terminal, Resgatar?", MsgBoxStyle.Critical + MsgBoxStyle.YesNo)
-                        If ret = 6 Then
+                        If ret = vbYes Then
                             'Faz nada e mantem como esta resgatando
                             mydbAdmin.Close()
                             mydbAdmin = Nothing
@@ -202,7 +202,7 @@ Partial Public Class FrmMain
                         End If
                     Else
 
-                        Dim ret As Integer = MsgBox("Ordem de Producao aberta por outro terminal", MsgBoxStyle.Critical)
+                        MsgBox("Ordem de Producao aberta por outro terminal", MsgBoxStyle.Critical)
                         mydbAdmin.Close()
                         mydbAdmin = Nothing
                         Exit Sub
@@ -423,12 +423,12 @@ Partial Public Class FrmMain
 
         ' Automatic production skips the confirmation by acting as if Yes (6) was answered.
         If vProducaoAuto = 1 Then
-            ret = 6
+            ret = vbYes
         Else
             ret = MsgBox("Tem certeza?", MsgBoxStyle.YesNo + MsgBoxStyle.Critical)
         End If
 
-        If ret <> 6 Then
+        If ret <> vbYes Then
             Exit Sub
         End If
 
@@ -447,7 +447,7 @@ Partial Public Class FrmMain
 
             myrs = New ADODB.Recordset
             mySQL = "SELECT sum(quant) as Tot FROM Producao where conferido = 1 and IdOrdemProd = " & Str(xIdOrdemProdSel)
-            myrs.Open(mySQL, mydbAdmin, 1, -1)
+            myrs.Open(mySQL, mydbAdmin, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
 
             ' With ImpedirExclusaoOP set, an order with no checked quantity (sum 0 or NULL) cannot
             ' be finished.
@@ -474,7 +474,7 @@ Partial Public Class FrmMain
 
             myrs = New ADODB.Recordset
             mySQL = "SELECT sum(quant) as Tot FROM Producao where conferido = 1 and IdOrdemProd = " & Str(xIdOrdemProdSel) & " and IdPallet = " & Str(xIdPalletSel)
-            myrs.Open(mySQL, mydbAdmin, 1, -1)
+            myrs.Open(mySQL, mydbAdmin, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
 
             ' The pallet count is the checked quantity on the current pallet plus vQtPalletUsado,
             ' for example 30 + 5 = 35. A NULL sum counts as 0.
@@ -491,7 +491,7 @@ Partial Public Class FrmMain
                 Dim ret2 As Integer
 
                 ret2 = MsgBox("Finalizar o Pallet?", MsgBoxStyle.YesNo + MsgBoxStyle.Critical)
-                If ret2 = 6 Then
+                If ret2 = vbYes Then
                     FinalizarPallet(xIdPalletSel, xIdOrdemProdSel, vQuantPallet)
                 Else
                     mySQL = "update pallet set QtCaixas = " & Str(vQuantPallet) & " where idPallet = " & Str(xIdPalletSel)
@@ -611,7 +611,7 @@ Partial Public Class FrmMain
 
         End If
 
-        myrs.Open(mySQL, mydb, 1, -1)
+        myrs.Open(mySQL, mydb, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockUnspecified)
 
         ' An empty result returns 0 and clears the pallet label.
         If myrs.RecordCount > 0 Then

@@ -17,7 +17,7 @@ Partial Public Class FrmMain
         zplfinal = sb.ToString
         Dim campozpl As String
         Dim infoZPL As String
-        Dim origem As String
+        Dim formato As String
         Dim formataEsteCampo As String
         Dim zplCorrente As String = ""
         Dim lotefinal As String = "" 'Será atualizado caso seja camporelacionamento
@@ -36,7 +36,7 @@ Partial Public Class FrmMain
             ' Row 0 is the grid header.
             For linha = 1 To C1F2.Rows.Count - 1
                 campozpl = Me.C1F2(linha, "campozpl")
-                origem = Me.C1F2(linha, "formato")
+                formato = Me.C1F2(linha, "formato")
                 formataEsteCampo = Me.C1F2(linha, "expressao")
                 campoRelacionamento = Me.C1F2(linha, 2)
                 Dim estilo = C1F2.GetCellStyle(linha, "dados")
@@ -44,7 +44,7 @@ Partial Public Class FrmMain
                     If estilo.Format <> "" Then
                         ' The "formato" column serves both as a Format pattern here and as a pad
                         ' width or date pattern below.
-                        infoZPL = Format(Me.C1F2(linha, "dados"), origem)
+                        infoZPL = Format(Me.C1F2(linha, "dados"), formato)
                     Else
                         infoZPL = Me.C1F2(linha, "dados")
                     End If
@@ -57,32 +57,32 @@ Partial Public Class FrmMain
                     Dim formato1 = "N3" 'Complemento para o Format
                     ' The format may be "N2;6x": the part with N is the numeric format and the
                     ' part with x is the pad width. A bare "N2" gets width 5.
-                    If origem.Contains(";") Then
-                        arrayformato = origem.Split(";"c)
+                    If formato.Contains(";") Then
+                        arrayformato = formato.Split(";"c)
                         For cont = 0 To arrayformato.Length - 1
                             If arrayformato(cont).Contains("N") Then
                                 formato1 = arrayformato(cont)
                             ElseIf arrayformato(cont).Contains("x") Then
-                                origem = arrayformato(cont)
+                                formato = arrayformato(cont)
                             End If
                         Next
                     Else
-                        If origem.Contains("N") Then
-                            formato1 = origem
-                            origem = "x5"
+                        If formato.Contains("N") Then
+                            formato1 = formato
+                            formato = "x5"
                         End If
                     End If
 
-                    If origem.Contains("x") Then ' 5ix = preenche com 5 zeros a esquerda. ix = sempre inteiro
-                        origem = origem.Replace("x", "")
+                    If formato.Contains("x") Then ' 5ix = preenche com 5 zeros a esquerda. ix = sempre inteiro
+                        formato = formato.Replace("x", "")
                     End If
 
-                    If origem <> "" Then
+                    If formato <> "" Then
                         infoZPL = Decimal.Parse(infoZPL).ToString(formato1)
                         ' Both separators are removed so the decimals become implied digits.
                         ' 12.345 with "N2" gives "12.35", then "1235", then "001235" with width 6.
                         infoZPL = infoZPL.Replace(",", "").Replace(".", "")
-                        infoZPL = infoZPL.PadLeft(origem, "0"c)
+                        infoZPL = infoZPL.PadLeft(formato, "0"c)
 
                     Else
                         infoZPL = infoZPL.PadLeft(5, "0"c)
@@ -93,11 +93,11 @@ Partial Public Class FrmMain
                     ' counting the label being generated.
                     Dim arrayImp() As Object = Split(Me.LblProdPallet.Text, "/")
                     idUltimaLinha = Integer.Parse(arrayImp(0)) + 1 ' Incluindo a que será gerada
-                    If origem.Contains("x") Then ' 5ix = preenche com 5 zeros a esquerda. i = sempre inteiro
-                        origem = origem.Replace("x", "")
+                    If formato.Contains("x") Then ' 5ix = preenche com 5 zeros a esquerda. i = sempre inteiro
+                        formato = formato.Replace("x", "")
                     End If
-                    If origem <> "" Then
-                        infoZPL = idUltimaLinha.ToString.PadLeft(origem, "0"c)
+                    If formato <> "" Then
+                        infoZPL = idUltimaLinha.ToString.PadLeft(formato, "0"c)
                     Else
                         infoZPL = idUltimaLinha.ToString.PadLeft(3, "0"c)
                     End If
@@ -105,18 +105,18 @@ Partial Public Class FrmMain
 
                 ' The date is offset from Now by the unit in vTipoValidade. Any other unit leaves
                 ' the raw grid value.
-                If Me.C1F2(linha, "campointerno") = "validade" AndAlso origem <> "" Then
+                If Me.C1F2(linha, "campointerno") = "validade" AndAlso formato <> "" Then
                     'Pegamos o número de dias para validade... Exemplo 30 dias
                     prazoValidade = CInt(Me.C1F2(linha, "validade"))
-                    If origem <> "" Then
+                    If formato <> "" Then
                         If vTipoValidade = "horas" Then
-                            infoZPL = Format(Now.AddHours(prazoValidade), origem)
+                            infoZPL = Format(Now.AddHours(prazoValidade), formato)
                         ElseIf vTipoValidade = "dias" Then
-                            infoZPL = Format(Now.AddDays(prazoValidade), origem)
+                            infoZPL = Format(Now.AddDays(prazoValidade), formato)
                         ElseIf vTipoValidade = "meses" Then
-                            infoZPL = Format(Now.AddMonths(prazoValidade), origem)
+                            infoZPL = Format(Now.AddMonths(prazoValidade), formato)
                         ElseIf vTipoValidade = "anos" Then
-                            infoZPL = Format(Now.AddYears(prazoValidade), origem)
+                            infoZPL = Format(Now.AddYears(prazoValidade), formato)
                         End If
                     End If
 
