@@ -84,51 +84,51 @@ Partial Public Class FrmMain
         ReDim DispBuf(DispLen)
 
         done = 0
-        fstate = 0
+        fstate = MOD_INIT
 
         For i = 0 To DispLen
             RecvByte = RecvData(i)
 
             ' A null byte is dropped from the text only: after DO, WILL and the like it is option 0
             ' (binary).
-            If RecvByte = 0 And fstate = 0 Then
+            If RecvByte = 0 And fstate = MOD_INIT Then
                 Continue For
             End If
 
             ' States: 0 text, 1 after IAC, 2 DONT, 3 DO, 4 WONT, 5 WILL, 6 after SB, 7 inside a
             ' subnegotiation until SE.
             Select Case fstate
-                Case 0
+                Case MOD_INIT
                     If RecvByte = CMD_IAC Then
-                        fstate = 1
+                        fstate = MOD_IAC_START
                     Else
                         DispBuf(done) = RecvData(i)
                         done += 1
                     End If
-                Case 1
+                Case MOD_IAC_START
 
                     ' IAC has been received
                     Select Case RecvByte
                         'negotiation commands
                         Case CMD_DONT
-                            fstate = 2
+                            fstate = MOD_DONT
                         Case CMD_DO
-                            fstate = 3
+                            fstate = MOD_DO
                         Case CMD_WONT
-                            fstate = 4
+                            fstate = MOD_WONT
                         Case CMD_WILL
-                            fstate = 5
+                            fstate = MOD_WILL
                         Case CMD_SB
-                            fstate = 6
+                            fstate = MOD_SB
                         Case Else
                             'not handling others.
-                            fstate = 0
+                            fstate = MOD_INIT
                     End Select
-                Case 3 ' Do
+                Case MOD_DO ' Do
                     Select Case RecvData(i)
-                        Case 0   ' don't we don't support this
+                        Case OPT_BIN   ' don't we don't support this
                             RespBuf = CMD_IAC & "," & CMD_WILL & "," & RecvData(i)
-                        Case 3
+                        Case OPT_SUPP
                             RespBuf = CMD_IAC & "," & CMD_WILL & "," & RecvData(i)
                         Case OPT_TERM   ' terminal type
                             RespBuf = CMD_IAC & "," & CMD_WILL & "," & RecvData(i)
@@ -139,58 +139,58 @@ Partial Public Class FrmMain
                         Case Else   ' won't send ALL other requests
                             RespBuf = CMD_IAC & "," & CMD_WONT & "," & RecvData(i)
                     End Select
-                    fstate = 0
-                Case 5                                          ' will
+                    fstate = MOD_INIT
+                Case MOD_WILL                                          ' will
                     Select Case RecvData(i)
-                        Case 0   ' don't we don't support this
+                        Case OPT_BIN   ' don't we don't support this
                             RespBuf = CMD_IAC & "," & CMD_DO & "," & RecvData(i)
-                        Case 1                                  ' ECHO
+                        Case OPT_ECHO                                  ' ECHO
                             RespBuf = CMD_IAC & "," & CMD_DO & "," & RecvData(i)
-                        Case 3
+                        Case OPT_SUPP
                             RespBuf = CMD_IAC & "," & CMD_DO & "," & RecvData(i)
                         Case Else                               ' won't DONT
                             RespBuf = CMD_IAC & "," & CMD_DONT & "," & RecvData(i)
                     End Select
-                    fstate = 0
-                Case 4                                          ' wont
+                    fstate = MOD_INIT
+                Case MOD_WONT                                          ' wont
                     ' Any other option after WONT or DONT gets no reply.
                     Select Case RecvData(i)
-                        Case 1                                  'dont echo
+                        Case OPT_ECHO                                  'dont echo
                             RespBuf = CMD_IAC & "," & CMD_DONT & "," & RecvData(i)
-                        Case 3                                  'unlikely but maybe this is oppossite of will.
+                        Case OPT_SUPP                                  'unlikely but maybe this is oppossite of will.
                             RespBuf = CMD_IAC & "," & CMD_DONT & "," & RecvData(i)
                     End Select
-                    fstate = 0
-                Case 2   ' responding to a "dont"
+                    fstate = MOD_INIT
+                Case MOD_DONT   ' responding to a "dont"
                     Select Case RecvData(i)
-                        Case 1   ' echo? Then don't do it
+                        Case OPT_ECHO   ' echo? Then don't do it
                             RespBuf = CMD_IAC & "," & CMD_WONT & "," & RecvData(i)
 
                         Case OPT_NAWS     ' NAWS Window Size
                             RespBuf = CMD_IAC & "," & CMD_WONT & "," & RecvData(i)
                     End Select
-                    fstate = 0
+                    fstate = MOD_INIT
                 ' Only terminal type and environment subnegotiations are followed to SE. For any
                 ' other option, the following bytes are read as plain text.
-                Case 6
+                Case MOD_SB
                     Select Case RecvData(i)
                         Case OPT_TERM
                             opt = OPT_TERM   ' terminal type
-                            fstate = 7
+                            fstate = MOD_WAITFOR_SE
                         Case OPT_NENVIR  ' Telnet Environ Option
                             opt = OPT_NENVIR
-                            fstate = 7
+                            fstate = MOD_WAITFOR_SE
                         Case Else
-                            fstate = 0
+                            fstate = MOD_INIT
                     End Select
-                Case 7
+                Case MOD_WAITFOR_SE
                     ' Bytes before SE are skipped. Only terminal type gets an answer; environment
                     ' is read through and dropped.
                     If RecvData(i) = CMD_SE Then
                         If opt = OPT_TERM Then
                             RespBuf = CMD_IAC & "," & CMD_SB & "," & OPT_TERM & "," & 0 & ",86,84,49,48,48," & CMD_IAC & "," & CMD_SE
                         End If
-                        fstate = 0
+                        fstate = MOD_INIT
                     End If
             End Select
 

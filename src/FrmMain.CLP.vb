@@ -132,7 +132,7 @@ Partial Public Class FrmMain
                         Dim DadosCoil As Boolean() = EMB.ReadCoils(0, 4)
                         serv.Logging(Serv.LogNivel.TRACE, "Leitura recebida do CLP", "")
 
-                        If DadosCoil(0) = CBool("True") Then
+                        If DadosCoil(0) = True Then
                             Sensor1Aacionado = True
                             Me.Invoke(Sub() chkSensorLinha1.Checked = True)
                             If LinhaSelecionnada = "Linha 1" Then
@@ -159,7 +159,7 @@ Partial Public Class FrmMain
                             Me.Invoke(Sub() chkSensorLinha1.Checked = False)
                         End If
 
-                        If DadosCoil(2) = CBool("True") Then
+                        If DadosCoil(2) = True Then
                             Sensor2Aacionado = True
                             Me.Invoke(Sub() chkSensorLinha2.Checked = True)
                             If LinhaSelecionnada = "Linha 2" Then
@@ -348,8 +348,7 @@ Partial Public Class FrmMain
                 timerS71200.Stop()
                 Exit Sub
             End If
-            Dim serv2 As New Serv
-            serv2.Logging(Serv.LogNivel.DEBUG, "Erro ao fazer leitura do CLP.  " & ex.Message & vbCrLf & ex.StackTrace, "")
+            servico.Logging(Serv.LogNivel.DEBUG, "Erro ao fazer leitura do CLP.  " & ex.Message & vbCrLf & ex.StackTrace, "")
             Thread.Sleep(500)
         End Try
 
@@ -387,8 +386,7 @@ Partial Public Class FrmMain
                 cntreconectarS71200 = 0
                 Exit Sub
             End If
-            Dim serv2 As New Serv
-            serv2.Logging(Serv.LogNivel.DEBUG, "Erro ao fazer leitura do CLP.  " & ex.Message & vbCrLf & ex.StackTrace, "")
+            servico.Logging(Serv.LogNivel.DEBUG, "Erro ao fazer leitura do CLP.  " & ex.Message & vbCrLf & ex.StackTrace, "")
             Thread.Sleep(500)
         End Try
 

@@ -356,8 +356,8 @@ Next0:
             End If
         End If
         Dim i As Integer = MsgBox("Tem certeza?", MsgBoxStyle.YesNo + MsgBoxStyle.Critical)
-        ' 6 is MsgBoxResult.Yes; any other answer cancels.
-        If i <> 6 Then
+        ' Any answer other than Yes cancels.
+        If i <> vbYes Then
             Exit Sub
         End If
         Dim _sql As String

@@ -127,7 +127,7 @@ Partial Public Class FrmMain
                 ' VB array bounds are inclusive, so this holds ReceiveBufferSize + 1 bytes. It is
                 ' cut to the count returned by Read.
                 Dim RecData As Byte() = New [Byte](clientSocket3.ReceiveBufferSize) {}
-                Dim lidos As Integer = serverStream3.Read(RecData, 0, CInt(clientSocket3.ReceiveBufferSize))
+                Dim lidos As Integer = serverStream3.Read(RecData, 0, clientSocket3.ReceiveBufferSize)
                 If lidos = 0 Then Exit While
                 ReDim Preserve RecData(lidos - 1)
 
@@ -162,105 +162,105 @@ Partial Public Class FrmMain
         Dim Opt As Byte
         Dim State As Integer ' 0=Normal / 1=CMD_IAC / 2=CMD_DONT / 3=CMD_DO / 4=CMD_WONT / 5=CMD_WILL / 6=CMD_SB
 
-        State = 0
+        State = MOD_INIT
         Dim i As Long
         Dim b As Byte
         For i = 0 To size
             b = RecvData3(i)
             ' NUL bytes are dropped from the display text only; after DO, WILL and the like, 0 is
             ' the binary option.
-            If b = 0 And State = 0 Then Continue For
+            If b = 0 And State = MOD_INIT Then Continue For
             Select Case State
-                Case 0
+                Case MOD_INIT
                     If b = CMD_IAC Then
-                        State = 1
+                        State = MOD_IAC_START
                     Else
                         DispBuf3(x) = RecvData3(i)
                         x += 1
                     End If
-                Case 1
+                Case MOD_IAC_START
                     Select Case b
                         Case CMD_DONT
-                            State = 2
+                            State = MOD_DONT
                         Case CMD_DO
-                            State = 3
+                            State = MOD_DO
                         Case CMD_WONT
-                            State = 4
+                            State = MOD_WONT
                         Case CMD_WILL
-                            State = 5
+                            State = MOD_WILL
                         Case CMD_SB
-                            State = 6
+                            State = MOD_SB
                         Case Else
-                            State = 0
+                            State = MOD_INIT
                     End Select
-                Case 3
+                Case MOD_DO
                     Select Case RecvData3(i)
-                        Case 0
+                        Case OPT_BIN
                             SendData = CMD_IAC & "," & CMD_WILL & "," & RecvData3(i)
-                        Case 3
+                        Case OPT_SUPP
                             SendData = CMD_IAC & "," & CMD_WILL & "," & RecvData3(i)
                         Case OPT_TERM
                             SendData = CMD_IAC & "," & CMD_WILL & "," & RecvData3(i)
                         Case OPT_NAWS
                             ' After agreeing to NAWS, sends the window size as two 16-bit values:
                             ' width 0*256+132 = 132 columns, height 0.
-                            SendData = CMD_IAC & "," & CMD_WILL & "," & RecvData3(i) & "," & CMD_IAC & "," & CMD_SB & "," & OPT_NAWS & "," & CStr(0) & "," & CStr(132) & "," & CStr(0) & "," & CStr(0) & "," & CMD_IAC & "," & CMD_SE
+                            SendData = CMD_IAC & "," & CMD_WILL & "," & RecvData3(i) & "," & CMD_IAC & "," & CMD_SB & "," & OPT_NAWS & "," & 0 & "," & 132 & "," & 0 & "," & 0 & "," & CMD_IAC & "," & CMD_SE
                         Case Else
                             SendData = CMD_IAC & "," & CMD_WONT & "," & RecvData3(i)
                     End Select
-                    State = 0
-                Case 5
+                    State = MOD_INIT
+                Case MOD_WILL
                     Select Case RecvData3(i)
-                        Case 0
+                        Case OPT_BIN
                             SendData = CMD_IAC & "," & CMD_DO & "," & RecvData3(i)
-                        Case 1
+                        Case OPT_ECHO
                             SendData = CMD_IAC & "," & CMD_DO & "," & RecvData3(i)
-                        Case 3
+                        Case OPT_SUPP
                             SendData = CMD_IAC & "," & CMD_DO & "," & RecvData3(i)
                         Case Else
                             SendData = CMD_IAC & "," & CMD_DONT & "," & RecvData3(i)
                     End Select
 
-                    State = 0
-                Case 4
+                    State = MOD_INIT
+                Case MOD_WONT
                     Select Case RecvData3(i)
-                        Case 1
+                        Case OPT_ECHO
                             SendData = CMD_IAC & "," & CMD_DONT & "," & RecvData3(i)
-                        Case 3
+                        Case OPT_SUPP
                             SendData = CMD_IAC & "," & CMD_DONT & "," & RecvData3(i)
                     End Select
-                    State = 0
-                Case 2
+                    State = MOD_INIT
+                Case MOD_DONT
                     Select Case RecvData3(i)
-                        Case 1
+                        Case OPT_ECHO
                             SendData = CMD_IAC & "," & CMD_WONT & "," & RecvData3(i)
-                        Case 31
+                        Case OPT_NAWS
                             SendData = CMD_IAC & "," & CMD_WONT & "," & RecvData3(i)
                     End Select
-                    State = 0
-                Case 6
+                    State = MOD_INIT
+                Case MOD_SB
                     Select Case RecvData3(i)
                         Case OPT_TERM
                             Opt = OPT_TERM
-                            State = 7
+                            State = MOD_WAITFOR_SE
                         Case OPT_NENVIR
                             Opt = OPT_NENVIR
-                            State = 7
+                            State = MOD_WAITFOR_SE
                         Case Else
                             ' Subnegotiations for other options drop back to normal state, so
                             ' their remaining bytes are treated as display text.
-                            State = 0
+                            State = MOD_INIT
                     End Select
                 ' State 7 means inside a subnegotiation, waiting for SE. Bytes until then are
                 ' neither shown nor answered.
-                Case 7
+                Case MOD_WAITFOR_SE
                     If RecvData3(i) = CMD_SE Then
                         If Opt = OPT_TERM Then
                             ' Answers the terminal-type request with IS (0) followed by the type
                             ' name as ASCII bytes.
                             SendData = CMD_IAC & "," & CMD_SB & "," & OPT_TERM & "," & 0 & "," & 86 & "," & 84 & "," & 49 & "," & 48 & "," & 48 & "," & CMD_IAC & "," & CMD_SE
                         End If
-                        State = 0
+                        State = MOD_INIT
                     End If
             End Select
             If SendData <> "" Then

@@ -36,7 +36,7 @@ Partial Public Class FrmMain
         ans = ""
         ans2 = ""
 
-        RecvCode = 0
+        RecvCode = MOD_INIT
 
         nTmpSend = UBound(RecvData2)
         ' The display buffer gets as many slots as the input has bytes, so copying data bytes can
@@ -50,7 +50,7 @@ Partial Public Class FrmMain
 
             ' Zero bytes are dropped from the display text only; after DO, WILL and the like, 0
             ' is the binary option.
-            If RecvDataCode = 0 And RecvCode = 0 Then
+            If RecvDataCode = 0 And RecvCode = MOD_INIT Then
                 Continue For
             End If
 
@@ -58,35 +58,35 @@ Partial Public Class FrmMain
             ' follows WONT, 5 follows WILL, 6 follows SB, and 7 skips subnegotiation bytes until
             ' SE.
             Select Case RecvCode
-                Case 0
+                Case MOD_INIT
                     If RecvDataCode = CMD_IAC Then
-                        RecvCode = 1
+                        RecvCode = MOD_IAC_START
                     Else
                         DispBuf2(nSiz) = RecvData2(nLoop)
                         nSiz = nSiz + 1
                     End If
-                Case 1
+                Case MOD_IAC_START
                     Select Case RecvDataCode
                         Case CMD_DONT
-                            RecvCode = 2
+                            RecvCode = MOD_DONT
                         Case CMD_DO
-                            RecvCode = 3
+                            RecvCode = MOD_DO
                         Case CMD_WONT
-                            RecvCode = 4
+                            RecvCode = MOD_WONT
                         Case CMD_WILL
-                            RecvCode = 5
+                            RecvCode = MOD_WILL
                         Case CMD_SB
-                            RecvCode = 6
+                            RecvCode = MOD_SB
                         Case Else
-                            RecvCode = 0
+                            RecvCode = MOD_INIT
                     End Select
                 ' Reply to DO: agree (WILL) for the listed options and refuse (WONT) any other.
                 ' For NAWS the window-size subnegotiation is sent straight away.
-                Case 3
+                Case MOD_DO
                     Select Case RecvData2(nLoop)
-                        Case 0
+                        Case OPT_BIN
                             ans = CMD_IAC & "," & CMD_WILL & "," & RecvData2(nLoop)
-                        Case 3
+                        Case OPT_SUPP
                             ans = CMD_IAC & "," & CMD_WILL & "," & RecvData2(nLoop)
                         Case OPT_TERM
                             ans = CMD_IAC & "," & CMD_WILL & "," & RecvData2(nLoop)
@@ -95,57 +95,57 @@ Partial Public Class FrmMain
                         Case Else
                             ans = CMD_IAC & "," & CMD_WONT & "," & RecvData2(nLoop)
                     End Select
-                    RecvCode = 0
+                    RecvCode = MOD_INIT
                 ' Reply to WILL: accept (DO) options 0, 1 and 3 and refuse (DONT) the rest.
-                Case 5
+                Case MOD_WILL
                     Select Case RecvData2(nLoop)
-                        Case 0
+                        Case OPT_BIN
                             ans = CMD_IAC & "," & CMD_DO & "," & RecvData2(nLoop)
-                        Case 1
+                        Case OPT_ECHO
                             ans = CMD_IAC & "," & CMD_DO & "," & RecvData2(nLoop)
-                        Case 3
+                        Case OPT_SUPP
                             ans = CMD_IAC & "," & CMD_DO & "," & RecvData2(nLoop)
                         Case Else
                             ans = CMD_IAC & "," & CMD_DONT & "," & RecvData2(nLoop)
                     End Select
-                    RecvCode = 0
+                    RecvCode = MOD_INIT
                 ' WONT and DONT are acknowledged only for the listed options. Any other option
                 ' gets no reply.
-                Case 4
+                Case MOD_WONT
                     Select Case RecvData2(nLoop)
-                        Case 1
+                        Case OPT_ECHO
                             ans = CMD_IAC & "," & CMD_DONT & "," & RecvData2(nLoop)
-                        Case 3
+                        Case OPT_SUPP
                             ans = CMD_IAC & "," & CMD_DONT & "," & RecvData2(nLoop)
                     End Select
-                    RecvCode = 0
-                Case 2
+                    RecvCode = MOD_INIT
+                Case MOD_DONT
                     Select Case RecvData2(nLoop)
-                        Case 1
+                        Case OPT_ECHO
                             ans = CMD_IAC & "," & CMD_WONT & "," & RecvData2(nLoop)
-                        Case 31
+                        Case OPT_NAWS
                             ans = CMD_IAC & "," & CMD_WONT & "," & RecvData2(nLoop)
                     End Select
-                    RecvCode = 0
-                Case 6
+                    RecvCode = MOD_INIT
+                Case MOD_SB
                     Select Case RecvData2(nLoop)
                         Case OPT_TERM
                             RecvOption = OPT_TERM
-                            RecvCode = 7
+                            RecvCode = MOD_WAITFOR_SE
                         Case OPT_NENVIR
                             RecvOption = OPT_NENVIR
-                            RecvCode = 7
+                            RecvCode = MOD_WAITFOR_SE
                         Case Else
-                            RecvCode = 0
+                            RecvCode = MOD_INIT
                     End Select
-                Case 7
+                Case MOD_WAITFOR_SE
                     ' The reply is sent on SE without checking the bytes between SB and SE. Only
                     ' TERMINAL-TYPE gets an answer, built from fixed bytes; NEW-ENVIRON gets none.
                     If RecvData2(nLoop) = CMD_SE Then
                         If RecvOption = OPT_TERM Then
                             ans = CMD_IAC & "," & CMD_SB & "," & OPT_TERM & "," & 0 & "," & 86 & "," & 84 & "," & 49 & "," & 48 & "," & 48 & "," & CMD_IAC & "," & CMD_SE
                         End If
-                        RecvCode = 0
+                        RecvCode = MOD_INIT
                     End If
             End Select
 

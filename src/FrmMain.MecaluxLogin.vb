@@ -345,7 +345,7 @@ Partial Public Class FrmMain
     Threading.Thread.Sleep(vTempoSaida03)
     If vIsPortaSerialPlaca = 1 Then
       If serialPort3.IsOpen Then
-        serialPort3.Write("C".ToLower)
+        serialPort3.Write("c")
       End If
     ElseIf vIsPortaSerialPlaca = 2 Then
       xSaidas(TransformaSaida("C")) = False

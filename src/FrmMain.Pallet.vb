@@ -119,13 +119,13 @@ Partial Public Class FrmMain
             Exit Sub
         End If
         Dim vCodigoEstorno As String
-        Dim vRg As Integer
+        Dim vResposta As Integer
 
         ' Column 3 holds the label code.
         vCodigoEstorno = C1F3(C1F3.RowSel, 3)
-        vRg = MsgBox("Tem certeza que voce quer estornar o RG: " & vCodigoEstorno, MsgBoxStyle.Critical + MsgBoxStyle.YesNo)
+        vResposta = MsgBox("Tem certeza que voce quer estornar o RG: " & vCodigoEstorno, MsgBoxStyle.Critical + MsgBoxStyle.YesNo)
 
-        If vRg <> vbYes Then
+        If vResposta <> vbYes Then
             Exit Sub
         End If
 
@@ -217,7 +217,7 @@ Partial Public Class FrmMain
 
     Private Sub C1F6_Click(sender As Object, e As EventArgs) Handles C1F6.Click
         Dim vCodigoEstorno As String
-        Dim vRg As Integer
+        Dim vResposta As Integer
 
         ' A click in column 0 of a data row reverses that label. The same level and
         ' stopped-production rules as Button6 apply.
@@ -234,9 +234,9 @@ Partial Public Class FrmMain
                 End If
 
                 vCodigoEstorno = C1F6(C1F6.RowSel, 3)
-                vRg = MsgBox("Tem certeza que voce quer estornar o RG: " & vCodigoEstorno, MsgBoxStyle.Critical + MsgBoxStyle.YesNo)
+                vResposta = MsgBox("Tem certeza que voce quer estornar o RG: " & vCodigoEstorno, MsgBoxStyle.Critical + MsgBoxStyle.YesNo)
 
-                If vRg <> vbYes Then
+                If vResposta <> vbYes Then
                     Exit Sub
                 End If
 
@@ -521,7 +521,7 @@ Partial Public Class FrmMain
         End If
         Threading.Thread.Sleep(Convert.ToInt32(NumTempoS4.Value))
         If vIsPortaSerialPlaca = 1 Then
-            If serialPort3.IsOpen Then serialPort3.Write("D".ToLower)
+            If serialPort3.IsOpen Then serialPort3.Write("d")
         ElseIf vIsPortaSerialPlaca = 2 Then
             xSaidas(TransformaSaida("D")) = False
         End If

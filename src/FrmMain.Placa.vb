@@ -567,7 +567,7 @@ Partial Public Class FrmMain
 
                 serverResponse = New Byte(clientSocket2.ReceiveBufferSize) {}
                 ' Read returns 0 once the reader closes the connection, which ends the loop.
-                Dim lidos As Integer = serverStream2.Read(serverResponse, 0, CInt(clientSocket2.ReceiveBufferSize))
+                Dim lidos As Integer = serverStream2.Read(serverResponse, 0, clientSocket2.ReceiveBufferSize)
                 If lidos = 0 Then Exit While
                 ReDim Preserve serverResponse(lidos - 1)
 
